@@ -1,0 +1,56 @@
+Partial Class sg_cube
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents ImprexportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportHTMLToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportMSExcelToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportTXTToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ImpressionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SauvegardeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LectureToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents menucube As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents TrierToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AffichageEnToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ColonnesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LignesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AscendingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AnnulerToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ColonnesToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AnnulerToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents formatdonnee1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FormatSeulement As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FormatEtDonnéesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FormatSeulementToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContourCube1 As ContourComponents.OLAP.ContourCube
+    Friend WithEvents ContourHeaderFooterEditor1 As ContourComponents.OLAP.ContourHeaderFooterEditor
+    Friend WithEvents ContourPrintReport1 As ContourComponents.OLAP.ContourPrintReport
+    Friend WithEvents ContourStyleEditor1 As ContourComponents.OLAP.ContourStyleEditor
+    Friend WithEvents ContourSlice1 As ContourComponents.OLAP.ContourSlice
+    Friend WithEvents ContourStyleHolder1 As ContourComponents.OLAP.ContourStyleHolder
+    Friend WithEvents ContourStylesheet1 As ContourComponents.OLAP.ContourStylesheet
+    Friend WithEvents sg_pivot As ContourComponents.OLAP.ContourGrid
+    Friend WithEvents ContourPDFReport1 As ContourComponents.OLAP.ContourPDFReport
+    Friend WithEvents exportpdf As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AjoutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DonnéesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TreeviewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OutilsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SuppressionFiltresToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CréationFormuleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents formules As System.Windows.Forms.Panel
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents la_formule As System.Windows.Forms.RichTextBox
+    Friend WithEvents le_titre_formule As System.Windows.Forms.TextBox
+    Friend WithEvents le_nom_formule As System.Windows.Forms.TextBox
+    Friend WithEvents Bcancel As System.Windows.Forms.Button
+    Friend WithEvents Bok As System.Windows.Forms.Button
+    Friend WithEvents btest As System.Windows.Forms.Button
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents liste_des_facts As System.Windows.Forms.ComboBox
+    Friend WithEvents pfiltre As System.Windows.Forms.Panel
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+End Class
