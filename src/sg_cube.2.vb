@@ -232,21 +232,21 @@ Partial Public Class sg_cube
                         le_format = mes_fonctions.entry(mes_temp, 4, "!")
                         mes_temp = mes_fonctions.entry(mes_temp, 1, "!")
                     End If
-                    ' Min, max or count come from a third "!" field still left in mes_temp;
-                    ' anything with fewer fields is summed.
-                    If mes_fonctions.num_entries(mes_temp, "!") > 2 Then
+                    ' Min, max or count come from the third "!" field, kept in le_type_calcul;
+                    ' anything else is summed.
+                    If LCase(le_type_calcul) = "min" Or LCase(le_type_calcul) = "max" Or LCase(le_type_calcul) = "count" Then
 
-                        If LCase(mes_fonctions.entry(mes_temp, 3, "!")) = LCase("min") Then
+                        If LCase(le_type_calcul) = LCase("min") Then
                             ' The base fact reads the column with the chosen aggregator, and the
                             ' cube fact of the same name shows it through "$self".
                             ContourCube1.BaseFacts.Add(New ContourComponents.OLAP.CubeBaseFact(p_DataTable.Columns.Item(mes_fonctions.entry(mes_temp, 1, "!")).ColumnName, p_DataTable.Columns.Item(mes_fonctions.entry(mes_temp, 1, "!")).ColumnName, ContourComponents.OLAP.DatasetAggregator.Min))
                             ContourCube1.Facts.Add(New ContourComponents.OLAP.CubeFact(p_DataTable.Columns.Item(mes_fonctions.entry(mes_temp, 1, "!")).ColumnName, "MIN($self)"))
                         End If
-                        If LCase(mes_fonctions.entry(mes_temp, 3, "!")) = LCase("max") Then
+                        If LCase(le_type_calcul) = LCase("max") Then
                             ContourCube1.BaseFacts.Add(New ContourComponents.OLAP.CubeBaseFact(p_DataTable.Columns.Item(mes_fonctions.entry(mes_temp, 1, "!")).ColumnName, p_DataTable.Columns.Item(mes_fonctions.entry(mes_temp, 1, "!")).ColumnName, ContourComponents.OLAP.DatasetAggregator.Max))
                             ContourCube1.Facts.Add(New ContourComponents.OLAP.CubeFact(p_DataTable.Columns.Item(mes_fonctions.entry(mes_temp, 1, "!")).ColumnName, "MAX($self)"))
                         End If
-                        If LCase(mes_fonctions.entry(mes_temp, 3, "!")) = LCase("count") Then
+                        If LCase(le_type_calcul) = LCase("count") Then
                             ContourCube1.BaseFacts.Add(New ContourComponents.OLAP.CubeBaseFact(p_DataTable.Columns.Item(mes_fonctions.entry(mes_temp, 1, "!")).ColumnName, p_DataTable.Columns.Item(mes_fonctions.entry(mes_temp, 1, "!")).ColumnName, ContourComponents.OLAP.DatasetAggregator.Count))
                             ContourCube1.Facts.Add(New ContourComponents.OLAP.CubeFact(p_DataTable.Columns.Item(mes_fonctions.entry(mes_temp, 1, "!")).ColumnName, "COUNT($self)"))
                         End If

@@ -200,10 +200,10 @@ Partial Public Class sg_cube
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bok.Click
         Try
             Dim i As Short
-            For i = 0 To ContourCube1.Facts.Count - 1
+            For i = ContourCube1.Facts.Count - 1 To 0 Step -1
                 If ContourCube1.Facts.Item(i).Name = le_nom_formule.Text Then
                     ContourCube1.Facts.Remove(ContourCube1.Facts.Item(i))
-                    sg_pivot.View.Facts.Remove(sg_pivot.View.Facts(i))
+                    sg_pivot.View.Facts.Remove(sg_pivot.View.Facts(le_nom_formule.Text))
                 End If
             Next
             ' The cube fact is added before the grid fact because the grid fact is tied to the
@@ -492,8 +492,9 @@ Partial Public Class sg_cube
                 End If
 
             Next
-            ' The dimension filter is inverted only when the Inversion box is unchecked.
-            If Not Inversion.Checked Then
+            ' The dimension filter is inverted only when the panel's own Inversion box (inv_filtre)
+            ' is unchecked.
+            If Not inv_filtre.Checked Then
                 sg_pivot.View.Slice.DimensionsFilter.Filter(ContourCube1.Dims.Item(liste_dims_filtre.Text), FilterOperation.Invert)
             End If
             ' Apply is called once, after all values are set, so the view is recomputed a single

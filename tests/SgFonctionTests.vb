@@ -1,0 +1,57 @@
+Imports Xunit
+
+Public Class SgFonctionTests
+
+    Private ReadOnly f As New sg_fonction()
+
+    <Fact>
+    Public Sub Entry_GivesTheFieldAtAPosition()
+        Assert.Equal("bc", f.entry("a|bc|d", "2"))
+        Assert.Equal("d", f.entry("a|bc|d", "3"))
+        Assert.Equal("", f.entry("a|bc|d", "4"))
+        Assert.Equal("y", f.entry("x;;y", "2", ";;"))
+    End Sub
+
+    <Fact>
+    Public Sub NumEntries_CountsTheFields()
+        Assert.Equal(3, f.num_entries("a|b|c"))
+        Assert.Equal(2, f.num_entries("a,b", ","))
+        Assert.Equal(1, f.num_entries(""))
+    End Sub
+
+    <Fact>
+    Public Sub Lookup_GivesThePositionIgnoringCase()
+        Assert.Equal(2L, f.lookup("a|b|c", "B"))
+        Assert.Equal(3L, f.lookup("Nord,Sud,Est", "est", ","))
+        Assert.Equal(0L, f.lookup("a|b|c", "z"))
+    End Sub
+
+    <Fact>
+    Public Sub LaPolice_ReadsNameSizeAndStyle()
+        Dim p = f.la_police("Arial,12,gras")
+        Assert.Equal("Arial", p.OriginalFontName)
+        Assert.Equal(12.0F, p.Size)
+        Assert.True(p.Bold)
+        ' A named font keeps the unit variable at its default, 0, which is GraphicsUnit.World.
+        Assert.Equal(GraphicsUnit.World, p.Unit)
+
+        ' Without a name: the generic sans-serif family, in points.
+        p = f.la_police("14,italique")
+        Assert.Equal(FontFamily.GenericSansSerif.Name, p.FontFamily.Name)
+        Assert.Equal(GraphicsUnit.Point, p.Unit)
+        Assert.Equal(FontStyle.Italic, p.Style)
+
+        ' A size of 0 becomes 10.
+        Assert.Equal(10.0F, f.la_police("Arial,0").Size)
+    End Sub
+
+    <Fact>
+    Public Sub LaPolice_TakesAnyOtherWordAsTheFontName()
+        Assert.Equal("Zorglub", f.la_police("Zorglub,12").OriginalFontName)
+        ' The last word wins.
+        Assert.Equal("Arial", f.la_police("12,Zorglub,Arial").OriginalFontName)
+        ' The style flags are added, not or-ed: "gras" twice is Bold + Bold = Italic.
+        Assert.Equal(FontStyle.Italic, f.la_police("Arial,12,gras,gras").Style)
+    End Sub
+
+End Class
