@@ -407,7 +407,12 @@ Partial Public Class sg_cube
         End If
         ' The same rule applies as in lecture: only "NON" is modeless.
         If p_modale = "NON" Then
-            Me.Show()
+            Try
+                Me.Show()
+            Catch ex As ObjectDisposedException
+                ' Export closes and disposes the window while it loads; Mono's Show then reaches
+                ' the disposed form, and there is nothing left to show.
+            End Try
         Else
             Me.ShowDialog()
         End If

@@ -192,12 +192,18 @@ Namespace ContourComponents.OLAP
             Return ""
         End Function
 
-        ''' <summary>One header cell for a tree-mode axis: the innermost value, indented by its level.</summary>
-        Friend Function TreeText(ByVal s As ViewAxisSection) As String
+        ''' <summary>
+        ''' One header cell for a tree-mode axis: the values that differ from the previous section,
+        ''' joined and indented by the level of the first of them.
+        ''' </summary>
+        Friend Function TreeText(ByVal s As ViewAxisSection, ByVal previous As ViewAxisSection) As String
             Dim depth = s.CurrentWidth
             If s.IsTotal Then Return New String(" "c, 2 * depth) & TotalsString
-            If depth = 0 Then Return ""
-            Return New String(" "c, 2 * (depth - 1)) & SectionText(s, depth - 1)
+            Dim first = 0
+            While previous IsNot Nothing AndAlso first < depth - 1 AndAlso first < previous.CurrentWidth AndAlso KeyText(previous.GetValue(first)) = KeyText(s.GetValue(first))
+                first += 1
+            End While
+            Return New String(" "c, 2 * first) & String.Join(" / ", Enumerable.Range(first, depth - first).Select(Function(l) SectionText(s, l)))
         End Function
 
         ''' <summary>
@@ -222,7 +228,7 @@ Namespace ContourComponents.OLAP
                 Next
                 For Each c In cols
                     For Each f In facts
-                        line.Add(If(v.HorizontalAxis.TreeMode, TreeText(c), SectionText(c, level)))
+                        line.Add(If(v.HorizontalAxis.TreeMode, TreeText(c, Nothing), SectionText(c, level)))
                     Next
                 Next
                 rows.Add(line.ToArray())
@@ -241,7 +247,7 @@ Namespace ContourComponents.OLAP
                 Dim s = rowSections(r)
                 Dim line As New List(Of String)
                 For i = 0 To headCols - 1
-                    line.Add(If(v.VerticalAxis.TreeMode, TreeText(s), SectionText(s, i)))
+                    line.Add(If(v.VerticalAxis.TreeMode, TreeText(s, If(r > 0, rowSections(r - 1), Nothing)), SectionText(s, i)))
                 Next
                 For c = 0 To cols.Count - 1
                     Dim cell = v.Cell(c, r)

@@ -276,7 +276,7 @@ Namespace ContourComponents.OLAP
         ''' <summary>A value as the grid shows it, through the dim's Format.</summary>
         Friend Function Display(ByVal v As Object) As String
             If v Is Nothing Then Return ""
-            If Not String.IsNullOrEmpty(Format) Then Return Strings.Format(v, Format)
+            If Not String.IsNullOrEmpty(Format) AndAlso Not TypeOf v Is String Then Return Strings.Format(v, Format)
             If TypeOf v Is Date AndAlso CDate(v).TimeOfDay = TimeSpan.Zero Then Return CDate(v).ToShortDateString()
             Return KeyText(v)
         End Function
