@@ -145,6 +145,33 @@ Namespace ContourComponents.OLAP
             DoubleBuffered = True
         End Sub
 
+        ' Bounds given while the grid is docked come back when the dock is lifted (an Anchor set),
+        ' as WinForms does on Windows; Mono would keep the docked bounds.
+        Private givenBounds As Rectangle?
+        Protected Overrides Sub SetBoundsCore(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal height As Integer, ByVal specified As BoundsSpecified)
+            If Dock <> DockStyle.None AndAlso specified <> BoundsSpecified.None Then
+                Dim r = If(givenBounds, Bounds)
+                If (specified And BoundsSpecified.X) <> 0 Then r.X = x
+                If (specified And BoundsSpecified.Y) <> 0 Then r.Y = y
+                If (specified And BoundsSpecified.Width) <> 0 Then r.Width = width
+                If (specified And BoundsSpecified.Height) <> 0 Then r.Height = height
+                givenBounds = r
+            ElseIf Dock = DockStyle.None AndAlso givenBounds.HasValue Then
+                Dim r = givenBounds.Value
+                givenBounds = Nothing
+                MyBase.SetBoundsCore(r.X, r.Y, r.Width, r.Height, BoundsSpecified.All)
+                Return
+            End If
+            MyBase.SetBoundsCore(x, y, width, height, specified)
+        End Sub
+        Protected Overrides Sub OnDockChanged(ByVal e As EventArgs)
+            MyBase.OnDockChanged(e)
+            If Dock = DockStyle.None AndAlso givenBounds.HasValue Then
+                Bounds = givenBounds.Value
+                givenBounds = Nothing
+            End If
+        End Sub
+
         Public ReadOnly Property View As GridView
             Get
                 Return m_view

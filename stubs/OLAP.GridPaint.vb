@@ -115,7 +115,7 @@ Namespace ContourComponents.OLAP
             For c = 0 To rows(0).Length - 1
                 Dim w = 40
                 For r = 0 To rows.Count - 1
-                    w = Math.Max(w, CInt(g.MeasureString(rows(r)(c), fontOf(r, c)).Width) + 10)
+                    w = Math.Max(w, CInt(g.MeasureString(rows(r)(c), fontOf(r, c)).Width) + 20)
                 Next
                 lefts(c + 1) = lefts(c) + w
             Next

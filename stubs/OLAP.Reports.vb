@@ -43,20 +43,21 @@ Namespace ContourComponents.OLAP
             Dim rows = Grid.BuildTable()
             Dim headRows = rows.Count - Grid.View.VerticalAxis.Sections.Count
             Dim nextRow = headRows
+            ' Draws the next page within bounds; True while rows are left.
+            Dim drawPage = Function(g As Graphics, bounds As Rectangle) As Boolean
+                               Dim pageTitle = If(nextRow = headRows, title, "")
+                               Dim lineH = Grid.Font.GetHeight(g) + 4
+                               Dim room = bounds.Height - If(pageTitle = "", 0, lineH * 2.4F)
+                               Dim count = Math.Max(1, CInt(Math.Floor(room / lineH)) - headRows)
+                               Dim page = rows.Take(headRows).Concat(rows.Skip(nextRow).Take(count)).ToList()
+                               StandIns.TableWriter.DrawTable(g, bounds, pageTitle, page, Grid.Font)
+                               nextRow += count
+                               Return nextRow < rows.Count
+                           End Function
             Using doc As New PrintDocument, dlg As New PrintPreviewDialog
                 doc.DefaultPageSettings.Landscape = PageSettings.Landscape
                 AddHandler doc.BeginPrint, Sub(s, e) nextRow = headRows
-                AddHandler doc.PrintPage,
-                    Sub(s, e)
-                        Dim pageTitle = If(nextRow = headRows, title, "")
-                        Dim lineH = Grid.Font.GetHeight(e.Graphics) + 4
-                        Dim room = e.MarginBounds.Height - If(pageTitle = "", 0, lineH * 2.4F)
-                        Dim count = Math.Max(1, CInt(Math.Floor(room / lineH)) - headRows)
-                        Dim page = rows.Take(headRows).Concat(rows.Skip(nextRow).Take(count)).ToList()
-                        StandIns.TableWriter.DrawTable(e.Graphics, e.MarginBounds, pageTitle, page, Grid.Font)
-                        nextRow += count
-                        e.HasMorePages = nextRow < rows.Count
-                    End Sub
+                AddHandler doc.PrintPage, Sub(s, e) e.HasMorePages = drawPage(e.Graphics, e.MarginBounds)
                 dlg.Document = doc
                 dlg.ShowDialog()
             End Using
