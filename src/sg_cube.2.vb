@@ -501,11 +501,11 @@ Partial Public Class sg_cube
                 If le_type_date = "YMW" Then
                     ContourCube1.Dims.Add(New ContourComponents.OLAP.CubeDim(p_DataTable.Columns.Item(le_champ_date).ColumnName, p_DataTable.Columns.Item(le_champ_date).ColumnName, CubeFieldType.DateTime))
                     ContourCube1.Dims.Add(New ContourComponents.OLAP.CubeDim("Annee", p_DataTable.Columns.Item(le_champ_date).ColumnName, ContourComponents.OLAP.DimModifier.Year))
-                    ContourCube1.Dims.Add(New ContourComponents.OLAP.CubeDim("Trimestre", p_DataTable.Columns.Item(le_champ_date).ColumnName, ContourComponents.OLAP.DimModifier.Month))
+                    ContourCube1.Dims.Add(New ContourComponents.OLAP.CubeDim("Mois", p_DataTable.Columns.Item(le_champ_date).ColumnName, ContourComponents.OLAP.DimModifier.Month))
                     ContourCube1.Dims.Add(New ContourComponents.OLAP.CubeDim("Semaine", p_DataTable.Columns.Item(le_champ_date).ColumnName, ContourComponents.OLAP.DimModifier.Week))
                     ContourSlice1.Dims.Add(New ContourComponents.OLAP.SliceDim(p_DataTable.Columns.Item(le_champ_date).ColumnName, ContourComponents.OLAP.DimAxis.Vertical))
                     ContourSlice1.Dims.Add(New ContourComponents.OLAP.SliceDim("Annee", ContourComponents.OLAP.DimAxis.Horizontal))
-                    ContourSlice1.Dims.Add(New ContourComponents.OLAP.SliceDim("Trimestre", ContourComponents.OLAP.DimAxis.Horizontal))
+                    ContourSlice1.Dims.Add(New ContourComponents.OLAP.SliceDim("Mois", ContourComponents.OLAP.DimAxis.Horizontal))
 
                     ContourSlice1.Dims.Add(New ContourComponents.OLAP.SliceDim("Semaine", ContourComponents.OLAP.DimAxis.Horizontal))
 

@@ -59,6 +59,7 @@ Namespace ContourComponents.OLAP
         Friend Function CompareValues(ByVal a As Object, ByVal b As Object) As Integer
             If a Is Nothing OrElse b Is Nothing Then Return If(a Is Nothing, If(b Is Nothing, 0, -1), 1)
             If TypeOf a Is Date AndAlso TypeOf b Is Date Then Return Date.Compare(CDate(a), CDate(b))
+            If TypeOf a Is Boolean AndAlso TypeOf b Is Boolean Then Return CBool(a).CompareTo(CBool(b))
             If IsNumeric(a) AndAlso IsNumeric(b) AndAlso Not TypeOf a Is String AndAlso Not TypeOf b Is String Then Return CDbl(a).CompareTo(CDbl(b))
             Return String.Compare(KeyText(a), KeyText(b), StringComparison.OrdinalIgnoreCase)
         End Function

@@ -57,7 +57,7 @@ Public Class ChartTests
         ' Charted measure r = qte / (qte - 6): Est (qte 6) cannot be computed, Nord -1, Sud 2.
         WithChart(Sub(c, g)
                       Dim v = c.sg_pivot.View
-                      v.Facts("qte").Engaged = False
+                      v.Facts("qte").Engaged = False     ' the user unticks Qté: r is charted
                       g.charge_graphique()
                       Dim one = {"Région: Est=0 Nord=-1 Sud=2"}
                       Assert.Equal(one, Drawn(g))
@@ -118,15 +118,25 @@ Public Class ChartTests
     <Fact>
     Public Sub Impression_ShowsAPrintPreviewOfOnePage()
         WithChart(Sub(c, g)
+                      ' Pages of the previewed document. Without a printer Mono shows a message
+                      ' too: close it, and always close the preview.
                       Dim pages = -1
-                      Answer(Sub(f)
-                                 Dim doc = CType(f, PrintPreviewDialog).Document
-                                 Dim preview As New PreviewPrintController()
-                                 doc.PrintController = preview
-                                 doc.Print()
-                                 pages = preview.GetPreviewPageInfo().Length
-                                 CloseDialog(f)
-                             End Sub)
+                      Dim onDialog As Action(Of Form) = Nothing
+                      onDialog = Sub(f)
+                                     Dim dlg = Application.OpenForms.OfType(Of PrintPreviewDialog)().FirstOrDefault()
+                                     If dlg Is Nothing Then Answer(onDialog)
+                                     If f IsNot dlg Then CloseDialog(f)
+                                     If dlg Is Nothing Then Return
+                                     Try
+                                         Dim preview As New PreviewPrintController()
+                                         dlg.Document.PrintController = preview
+                                         dlg.Document.Print()
+                                         pages = preview.GetPreviewPageInfo().Length
+                                     Finally
+                                         CloseDialog(dlg)
+                                     End Try
+                                 End Sub
+                      Answer(onDialog)
                       g.ImpressionToolStripMenuItem.PerformClick()
                       Assert.Equal(1, pages)
                   End Sub, ByRegionAndDate)

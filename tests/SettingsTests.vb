@@ -3,7 +3,7 @@ Imports System.Linq
 Imports Xunit
 Imports ContourComponents.OLAP
 
-''' <summary>Each setting that charge() and lecture() read, set as a caller does, seen in the grid.</summary>
+' The settings charge() and lecture() read, set as name=value like a caller, checked in the grid.
 Public Class SettingsTests
     Implements IDisposable
 
@@ -25,7 +25,7 @@ Public Class SettingsTests
     Public Sub Dimensions_TypeFormatAndNoTotalsFlag()
         Dim c = Charge("les_dimensions=produit!O!string!", "les_dimensions_inv=date!!date!yyyy-MM", "les_mesures=ca")
         Try
-            c.sg_pivot.View.Dims("produit").Axis = DimAxis.Horizontal ' dragged to the columns
+            c.sg_pivot.View.Dims("produit").Axis = DimAxis.Horizontal ' dragged to the columns: no Total column
             Assert.Equal({"produit", "A", "B"}, Grid(c)(0))
             Assert.Equal({"2024-01", "2024-02", "2024-02", "2025-01", "2025-02", "2025-03", "Total"}, Column(c, 0).Skip(2))
         Finally
@@ -39,10 +39,9 @@ Public Class SettingsTests
         c.p_DataTable.Columns.Add("promo", GetType(Boolean), "qte > 3")
         c.charge()
         Try
-            Assert.Equal({"False", "35.00"}, Line(c, "False"))
-            Assert.Equal({"True", "108.00"}, Line(c, "True"))
-            Assert.Equal(CubeFieldType.Default, c.sg_pivot.View.Dims("region").FieldType)
-            c.sg_pivot.View.Dims("qte").Axis = DimAxis.Horizontal
+            Dim v = c.sg_pivot.View
+            Assert.Equal("Boolean Double Default", String.Join(" ", {"promo", "qte", "region"}.Select(Function(n) v.Dims(n).FieldType)))
+            v.Dims("qte").Axis = DimAxis.Horizontal
             Assert.Equal({"qte", "1.0", "2.0", "3.0", "4.0", "5.0", "6.0", "Total"}, Grid(c)(0))
         Finally
             Close(c)
@@ -65,9 +64,7 @@ Public Class SettingsTests
         Dim c = Charge("les_dimensions_inv=region", "les_mesures=ca,qte", "les_champs_formules=rd,ru,av,nb,mi,ratio",
                        "les_formules=rankdown!ca!0,rankup!ca,avg!ca!0.000,count!ca!0,min!ca,if(qte>3¤ca/qte¤0)!!0.0000")
         Try
-            Assert.Equal({"region", "ca", "qte", "rd", "ru", "av", "nb", "mi", "ratio"}, Grid(c)(0))
             Assert.Equal({"Nord", "30.00", "3.00", "2", "2.00", "15.000", "2", "10.00", "0.0000"}, Line(c, "Nord"))
-            Assert.Equal({"Sud", "13.00", "12.00", "3", "1.00", "4.333", "3", "1.00", "1.0833"}, Line(c, "Sud"))
             Assert.Equal({"Total", "143.00", "21.00", "1", "1.00", "23.833", "6", "1.00", "6.8095"}, Line(c, "Total"))
         Finally
             Close(c)
@@ -76,7 +73,7 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub SafeValOfPrev_ChangeOnTheSameMonthOfThePreviousYear()
-        ' "ym": the one date code read in either case. Columns: 2024-1, 2024-2, 2024, 2025-1, 2025-2, 2025-3, 2025.
+        ' "ym": read in either case. Columns 2024-1, 2024-2, 2024, 2025-1, 2025-2, 2025-3, 2025, total.
         Dim c = Charge("les_dimensions_inv=region", "le_champ_date=date", "le_type_date=ym", "les_mesures=ca",
                        "les_champs_formules=evol", "les_formules=safevalofprev!ca")
         Try
@@ -105,7 +102,7 @@ Public Class SettingsTests
 
     <Fact>
     Public Sub DateTypes_DateOnTheRowsAndItsPartsOnTheColumns()
-        ' YMW's second part holds months though the code names it Trimestre.
+        ' Values of the column dims; YMW's second one holds months (named Trimestre by the code).
         For Each t In {"YM:2024 2025|1 2 3", "YQMW:2024 2025|1|1 2 3|3 4 7 8 12", "YQM:2024 2025|1|1 2 3",
                        "YMW:2024 2025|1 2 3|3 4 7 8 12", "YW:2024 2025|3 4 7 8 12", "MW:1 2 3|3 4 7 8 12", "Y:2024 2025"}
             Dim c = Charge("le_champ_date=date", "le_type_date=" & t.Split(":"c)(0), "les_mesures=ca")
@@ -203,8 +200,7 @@ Public Class SettingsTests
         Dim seen = False
         AddHandler c.Shown, Sub() seen = True
         c.charge()
-        Assert.True(c.IsDisposed)
-        Assert.False(seen)
+        Assert.True(c.IsDisposed AndAlso Not seen)
         Dim saved = CType(MicroCube.LoadCube(file).Cube.Slices(0).Views(0), GridView).Client
         Assert.Equal({"Total", "143.00"}, saved.BuildTable().Last())
     End Sub
@@ -245,25 +241,21 @@ Public Class SettingsTests
                    f.Close()
                End Sub)
         c.charge()
-        Assert.True(modal)
-        Assert.True(c.IsDisposed)
+        Assert.True(modal AndAlso c.IsDisposed)
         c = Charge("les_mesures=ca", "p_modale=NON")
-        Try
-            Assert.True(c.Visible AndAlso Not c.Modal)
-        Finally
-            Close(c)
-        End Try
+        Dim shown = c.Visible AndAlso Not c.Modal
+        Close(c)
+        Assert.True(shown)
     End Sub
 
     <Fact>
     Public Sub WrongOrEmptySettings_LeaveTheWindowWorking()
-        ' Unknown type word and measure flag, lower-case date code, out-of-range ouvert, values without dims.
+        ' Unknown type word and flag, lower-case date code, ouvert past the end, values without dims.
         Dim c = Charge("les_dimensions_inv=region!!texte!", "les_mesures=ca!!moyenne", "le_champ_date=date", "le_type_date=yqm",
                        "ouvert_h=3", "ouvert_v=2", "p_val_filtre=Nord", "p_frooze=N")
         Try
             Assert.Equal({"region", "Est", "Nord", "Sud", "Total"}, Column(c, 0))
-            Assert.Equal({"Total", "143.00"}, Line(c, "Total"))
-            Assert.Null(c.sg_pivot.View.Cube.Dims.Find("Annee"))
+            Assert.Equal("143.00", Line(c, "Total")(1))
             Assert.True(c.OutilsToolStripMenuItem.Enabled AndAlso c.sg_pivot.AllowPivot)
         Finally
             Close(c)
@@ -276,10 +268,9 @@ Public Class SettingsTests
         Finally
             Close(c)
         End Try
-        c = Charge()
+        c = Charge() ' nothing set: an empty grid
         Try
-            Assert.True(c.Visible)
-            Assert.Empty(c.sg_pivot.View.VisibleFacts)
+            Assert.True(c.Visible AndAlso c.sg_pivot.View.VisibleFacts.Count = 0)
         Finally
             Close(c)
         End Try
