@@ -332,27 +332,25 @@ Public Class graphique
                         Chartcontrol1.Series.Add(Serie1)
                         MsgBox(mon_titre)
                         ReadAxis(Axis1, Facts1, monnum2, Serie1)
-
-                    ElseIf Axis2.Dims.Count > 0 Then
-                        Dim mon_txt As String
-                        Dim Serie3 As DevExpress.XtraCharts.Series
-                        mon_txt = ConcatenateDimNames(Axis2)
-                        Serie3 = New DevExpress.XtraCharts.Series(mon_txt, ViewType.Line)
-                        Chartcontrol1.Series.Add(Serie3)
-                        ReadAxis(Axis2, Facts1, 0, Serie3)
-                        MsgBox(mon_txt)
-                    ElseIf Axis1.Dims.Count > 0 Then
-
-                        Dim mon_txt As String
-                        Dim Serie3 As DevExpress.XtraCharts.Series
-                        mon_txt = ConcatenateDimNames(Axis1)
-                        Serie3 = New DevExpress.XtraCharts.Series(mon_txt, ViewType.Line)
-                        MsgBox(mon_txt)
-                        Chartcontrol1.Series.Add(Serie3)
-                        ReadAxis(Axis1, Facts1, 0, Serie3)
                     End If
-
                 Next
+            ElseIf Axis2.Dims.Count > 0 Then
+                Dim mon_txt As String
+                Dim Serie3 As DevExpress.XtraCharts.Series
+                mon_txt = ConcatenateDimNames(Axis2)
+                Serie3 = New DevExpress.XtraCharts.Series(mon_txt, ViewType.Line)
+                Chartcontrol1.Series.Add(Serie3)
+                ReadAxis(Axis2, Facts1, 0, Serie3)
+                MsgBox(mon_txt)
+            ElseIf Axis1.Dims.Count > 0 Then
+
+                Dim mon_txt As String
+                Dim Serie3 As DevExpress.XtraCharts.Series
+                mon_txt = ConcatenateDimNames(Axis1)
+                Serie3 = New DevExpress.XtraCharts.Series(mon_txt, ViewType.Line)
+                MsgBox(mon_txt)
+                Chartcontrol1.Series.Add(Serie3)
+                ReadAxis(Axis1, Facts1, 0, Serie3)
             End If
 
             ' New series created from the template will use a plain line view.
@@ -735,12 +733,6 @@ Public Class graphique
 
             Mon_Strg = section.Datapoint.GetDimValue(CType(section.Axis.Dims(i), ContourField).Name).ToString
 
-            If i > 0 Then
-                result = result + Me.divider + Mon_Strg
-            Else
-                result = Mon_strg
-
-            End If
             If section.CurrentWidth > 1 Then
 
                 If i > 0 Then
