@@ -57,7 +57,12 @@ Namespace ContourComponents.OLAP
             Using doc As New PrintDocument, dlg As New PrintPreviewDialog
                 doc.DefaultPageSettings.Landscape = PageSettings.Landscape
                 AddHandler doc.BeginPrint, Sub(s, e) nextRow = headRows
-                AddHandler doc.PrintPage, Sub(s, e) e.HasMorePages = drawPage(e.Graphics, e.MarginBounds)
+                ' The page's own size less its margins: Mono hands a landscape MarginBounds on a
+                ' page it keeps portrait.
+                AddHandler doc.PrintPage, Sub(s, e)
+                                              Dim m = e.PageSettings.Margins
+                                              e.HasMorePages = drawPage(e.Graphics, New Rectangle(m.Left, m.Top, e.PageBounds.Width - m.Left - m.Right, e.PageBounds.Height - m.Top - m.Bottom))
+                                          End Sub
                 dlg.Document = doc
                 dlg.ShowDialog()
             End Using

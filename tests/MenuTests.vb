@@ -8,21 +8,17 @@ Imports NPOI.HSSF.UserModel
 Imports PdfSharp.Pdf.IO
 Imports Xunit
 
-''' <summary>The pivot window's menus Impr/export, Sauvegarde, Lecture and Tree view, item by item.</summary>
+''' <summary>The pivot window's menus Impr/export, Sauvegarde, Lecture and Tree view.</summary>
 Public Class MenuTests
     Implements IDisposable
 
-    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), "menutests-" & Guid.NewGuid().ToString("N"))
-
-    Public Sub New()
-        Directory.CreateDirectory(dir)
-    End Sub
+    Private ReadOnly dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "menutests-" & Guid.NewGuid().ToString("N"))).FullName
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(dir, True)
     End Sub
 
-    ''' <summary>Regions on the rows, products on the columns (as a user drags them), CA and Qté.</summary>
+    ''' <summary>Regions on the rows, products dragged to the columns, CA and Qté.</summary>
     Private Function Open(ParamArray more As String()) As sg_cube
         Dim c = Charge({"les_dimensions=produit", "les_titres_dim=Produit", "les_dimensions_inv=region", "les_titres_dim_inv=Région",
                         "les_mesures=ca,qte", "les_titres_mes=CA,Qté", "le_titre=Ventes"}.Concat(more).ToArray())
@@ -137,8 +133,7 @@ Public Class MenuTests
         Try
             Dim lines = File.ReadAllLines(Export(c, c.ExportTXTToolStripMenuItem, "grille.txt"))
             Assert.Equal({"Ventes", ""}, lines.Take(2))
-            Dim rows = Grid(c)
-            Assert.Equal(rows.Select(Function(r) String.Join(";", r.Where(Function(x) x <> ""))),
+            Assert.Equal(Grid(c).Select(Function(r) String.Join(";", r.Where(Function(x) x <> ""))),
                          lines.Skip(2).Select(Function(l) String.Join(";", Regex.Split(l.Trim(), "\s{2,}"))))
             ' Numbers are right-aligned, so every data line ends at the same column.
             Assert.Single(lines.Skip(4).Select(Function(l) l.Length).Distinct())
@@ -167,10 +162,10 @@ Public Class MenuTests
                        If dlg IsNot Nothing Then dlg.Close() ' with no printer Mono shows an error box over it
                    End Sub)
             c.ImpressionToolStripMenuItem.PerformClick()
-            Assert.Equal("PrintPreviewDialog", shown)
+            Assert.True(shown = "PrintPreviewDialog", shown & ": Mono shows an error box when CUPS has no printer")
             Assert.True(landscape) ' as the designer sets it
             Assert.Single(pages)
-            Dim page = CType(pages(0).Image, Bitmap) ' the table is drawn in its top part
+            Dim page = CType(pages(0).Image, Bitmap) ' the table: top third
             Assert.True(Enumerable.Range(0, page.Width * page.Height \ 3).Count(Function(i) page.GetPixel(i Mod page.Width, i \ page.Width).GetBrightness() < 0.5) > 200)
         Finally
             Close(c)
@@ -237,8 +232,7 @@ Public Class MenuTests
         Dim c = Charge("les_dimensions_inv=region,produit", "les_mesures=ca", "le_champ_date=date", "le_type_date=YM")
         Try
             Dim v = c.sg_pivot.View
-            ' Header rows and header columns of the grid's table: 3 and 3 (Annee, Mois, captions;
-            ' region, produit, date); a tree shows one header column or one row of column headers.
+            ' Header rows (Annee, Mois, captions) and columns (region, produit, date); a tree has one.
             Dim shape = Function() New Integer() {Grid(c).Count - v.VerticalAxis.Sections.Count, Grid(c)(0).Length - v.HorizontalAxis.Sections.Count}
             Dim items = {c.DonnéesToolStripMenuItem, c.TreeviewToolStripMenuItem}
             Dim axes = {v.VerticalAxis, v.HorizontalAxis}

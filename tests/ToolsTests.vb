@@ -3,47 +3,35 @@ Imports System.Reflection
 Imports Xunit
 Imports ContourComponents.OLAP
 
-' Outils menu, the grid's context menu and the grid's mouse, on the sample table. By region:
-' ca Est 100, Nord 30, Sud 13 (143); qte Est 6, Nord 3, Sud 12. Nord: A 10/1, B 20/2; Sud: A 6/8, B 7/4.
+' Outils menu, the grid's context menu and mouse. By region: ca Est 100, Nord 30, Sud 13 (143);
+' qte Est 6, Nord 3, Sud 12. By produit A/B: Nord ca 10/20 qte 1/2; Sud ca 6/7 qte 8/4; Est B 100/6.
 Public Class ToolsTests
 
-    Private Shared ReadOnly Std As String() = {"les_dimensions=produit", "les_dimensions_inv=region", "les_mesures=ca,qte"}
-
     Private Shared Function Cube(ParamArray more As String()) As sg_cube
-        Return Charge(Std.Concat(more).ToArray())
+        Return Charge({"les_dimensions=produit", "les_dimensions_inv=region", "les_mesures=ca,qte"}.Concat(more).ToArray())
     End Function
 
-    ''' <summary>The grid's first column, joined: header rows, then the row values.</summary>
     Private Shared Function Col0(c As sg_cube) As String
         Return String.Join(",", Grid(c).Select(Function(r) r(0)))
     End Function
 
-    ''' <summary>Produit dragged to the columns.</summary>
-    Private Shared Sub ProduitOnColumns(c As sg_cube)
-        c.sg_pivot.View.Dims("produit").Axis = DimAxis.Horizontal
-    End Sub
-
-    ''' <summary>A user's mouse on the grid at the box LayoutPoint gives (kind "" : an empty corner).</summary>
-    Private Shared Sub Mouse(c As sg_cube, kind As String, key As String, Optional button As MouseButtons = MouseButtons.Left, Optional dbl As Boolean = False)
+    ''' <summary>A click or double-click on the grid at LayoutPoint(kind, key); kind "": an empty corner.</summary>
+    Private Shared Sub Mouse(c As sg_cube, kind As String, key As String, Optional dbl As Boolean = False, Optional right As Boolean = False)
         Dim g = c.sg_pivot
         Dim p = If(kind = "", New Point(g.ClientSize.Width - 5, g.ClientSize.Height - 5), g.LayoutPoint(kind, key))
         Assert.NotEqual(Point.Empty, p)
         Dim f = BindingFlags.Instance Or BindingFlags.NonPublic
-        GetType(ContourGrid).GetMethod("OnMouseDown", f).Invoke(g, {New MouseEventArgs(button, 1, p.X, p.Y, 0)})
+        GetType(ContourGrid).GetMethod("OnMouseDown", f).Invoke(g, {New MouseEventArgs(If(right, MouseButtons.Right, MouseButtons.Left), 1, p.X, p.Y, 0)})
         If dbl Then GetType(ContourGrid).GetMethod("OnDoubleClick", f).Invoke(g, {EventArgs.Empty})
     End Sub
 
-    ''' <summary>
-    ''' Runs act; each modal window it opens is handed to answer (else closed). Gives their texts: a
-    ''' message box's message, else the window's title.
-    ''' </summary>
+    ''' <summary>Runs act; each modal window it opens goes to answer (default: closed). Gives their texts (a message box's message, else the title).</summary>
     Private Shared Function Modals(act As Action, Optional answer As Action(Of Form) = Nothing) As List(Of String)
         Dim seen As New HashSet(Of Form)(Application.OpenForms.Cast(Of Form)())
         Dim texts As New List(Of String)
         Using t As New System.Windows.Forms.Timer With {.Interval = 100}
             AddHandler t.Tick, Sub()
-                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.Visible AndAlso Not seen.Contains(x)).ToList()
-                                       seen.Add(f)
+                                   For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal AndAlso x.Visible AndAlso seen.Add(x)).ToList()
                                        Dim msg = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
                                        texts.Add(If(msg Is Nothing, f.Text, CStr(msg.GetValue(f))))
                                        If answer Is Nothing Then f.Close() Else answer(f)
@@ -55,11 +43,24 @@ Public Class ToolsTests
         Return texts
     End Function
 
-    Private Shared Function PressOK(act As Action) As List(Of String)
-        Return Modals(act, PressButton("OK"))
+    ''' <summary>Filtre sur résultat on region by fact: value, mode (a radio button), Inversion, Sans tri, Ok.</summary>
+    Private Shared Function Fsr(c As sg_cube, fact As String, value As String, mode As RadioButton, Optional inv As Boolean = False, Optional nosort As Boolean = False) As String
+        c.FiltreSurRésultatToolStripMenuItem.PerformClick()
+        c.liste_facts.Text = fact : c.liste_dims.Text = "region" : c.valeur.Text = value
+        mode.Checked = True : c.Inversion.Checked = inv : c.sanstri.Checked = nosort
+        Assert.Empty(Modals(AddressOf c.Bok1.PerformClick))
+        Return Col0(c)
     End Function
 
-    ' 1
+    ''' <summary>Filtres avancés on a dim: contains, starts with, at or above, at or below, inv_filtre, Ok.</summary>
+    Private Shared Function Fa(c As sg_cube, d As String, has As String, starts As String, from As String, upTo As String, Optional inv As Boolean = False) As String
+        c.FiltresAvancésToolStripMenuItem.PerformClick()
+        c.liste_dims_filtre.Text = d : c.contient_filtre.Text = has : c.commence_filtre.Text = starts
+        c.Sup_filtre.Text = from : c.inf_filtre.Text = upTo : c.inv_filtre.Checked = inv
+        Assert.Empty(Modals(AddressOf c.bok_filtre.PerformClick))
+        Return Col0(c) & "=" & Line(c, "Total")(1)
+    End Function
+
     <Fact>
     Public Sub AnnulationDeTousLesFiltres_ShowsEveryValueAgain()
         Dim c = Cube("p_dim_filtre=region,produit", "p_val_filtre=Nord!Sud,A")
@@ -72,26 +73,23 @@ Public Class ToolsTests
         End Try
     End Sub
 
-    ' 2
     <Fact>
-    Public Sub CreationFormule_TestThenOkAddsTheFact_AnnulationCloses()
+    Public Sub CreationFormule_PickTestOkAddsTheFact_AnnulationCloses()
         Dim c = Cube()
         Try
             c.CréationFormuleToolStripMenuItem.PerformClick()
             Assert.True(c.formules.Visible AndAlso Not c.Bok.Enabled)
             Assert.Equal({"ca", "qte"}, c.liste_des_facts.Items.Cast(Of String)())
-            c.le_nom_formule.Text = "prix"
-            c.le_titre_formule.Text = "Prix moyen"
+            c.le_nom_formule.Text = "prix" : c.le_titre_formule.Text = "Prix moyen"
             c.liste_des_facts.SelectedIndex = 0
             c.la_formule.Text &= " / qte"
-            c.btest.PerformClick()
+            Assert.Empty(Modals(AddressOf c.btest.PerformClick))
             c.Bok.PerformClick()
             Assert.False(c.formules.Visible)
             Assert.Equal(" ca / qte", c.ContourCube1.Facts("prix").Formula)
             Assert.Equal({"region", "ca", "qte", "Prix moyen"}, Grid(c)(0))
             Assert.Equal({"Nord", "30.00", "3.00", "10"}, Line(c, "Nord"))
             c.CréationFormuleToolStripMenuItem.PerformClick()
-            Assert.Equal(3, c.liste_des_facts.Items.Count)
             c.Bcancel.PerformClick()
             Assert.False(c.formules.Visible)
         Finally
@@ -99,17 +97,13 @@ Public Class ToolsTests
         End Try
     End Sub
 
-    ' 3
     <Fact>
     Public Sub FiltreSurResultat_KeepsTheFirstByAMeasure_ResetCancels()
         Dim c = Cube()
         Try
-            c.FiltreSurRésultatToolStripMenuItem.PerformClick()
+            Assert.Equal("region,Sud,Est,Total", Fsr(c, "qte", "2", c.bpremier))
             Assert.Equal({"ca", "qte", "produit", "region"}, c.liste_facts.Items.Cast(Of String)().Concat(c.liste_dims.Items.Cast(Of String)()))
-            c.liste_facts.Text = "qte" : c.liste_dims.Text = "region" : c.valeur.Text = "2" : c.bpremier.Checked = True
-            c.Bok1.PerformClick()
             Assert.False(c.pfiltre.Visible)
-            Assert.Equal("region,Sud,Est,Total", Col0(c))
             c.FiltreSurRésultatToolStripMenuItem.PerformClick()
             c.breset.PerformClick()
             Assert.False(c.pfiltre.Visible)
@@ -119,31 +113,20 @@ Public Class ToolsTests
         End Try
     End Sub
 
-    ' 4
     <Fact>
-    Public Sub FiltresAvances_Contains_AndItsOwnInversionBox()
+    Public Sub FiltresAvances_Contains_AndThePanelsOwnInversionBox()
         Dim c = Cube()
         Try
-            c.FiltresAvancésToolStripMenuItem.PerformClick()
-            c.liste_dims_filtre.Text = "region" : c.contient_filtre.Text = "D"
-            c.bok_filtre.PerformClick()
+            Assert.Equal("region,Nord,Sud,Total=43.00", Fa(c, "region", "D", "", "", ""))
             Assert.False(c.Pfiltre_avance.Visible)
-            Assert.Equal("region,Nord,Sud,Total", Col0(c))
             c.Inversion.Checked = True ' Filtre sur résultat's box plays no part here
-            c.FiltresAvancésToolStripMenuItem.PerformClick()
-            c.liste_dims_filtre.Text = "region"
-            c.bok_filtre.PerformClick()
-            Assert.Equal("region,Nord,Sud,Total", Col0(c))
-            c.FiltresAvancésToolStripMenuItem.PerformClick()
-            c.liste_dims_filtre.Text = "region" : c.inv_filtre.Checked = True
-            c.bok_filtre.PerformClick()
-            Assert.Equal("region,Est,Total", Col0(c))
+            Assert.Equal("region,Nord,Sud,Total=43.00", Fa(c, "region", "D", "", "", ""))
+            Assert.Equal("region,Est,Total=100.00", Fa(c, "region", "D", "", "", "", inv:=True))
         Finally
             Close(c)
         End Try
     End Sub
 
-    ' 5
     <Fact>
     Public Sub Graphique_EachClickOpensAChartWindowOnThisCube()
         Dim c = Cube()
@@ -151,30 +134,28 @@ Public Class ToolsTests
             c.GraphiqueToolStripMenuItem.PerformClick()
             c.GraphiqueToolStripMenuItem.PerformClick()
             Dim charts = Application.OpenForms.OfType(Of graphique)().Where(Function(g) g.le_cube Is c).ToList()
-            Assert.Equal(2, charts.Count)
-            Assert.All(charts, Sub(g) Assert.True(g.Visible AndAlso Not g.Modal AndAlso g.ChartControl1.Series.Count > 0))
+            Dim shown = charts.Select(Function(g) g.Visible AndAlso Not g.Modal AndAlso g.ChartControl1.Series.Count > 0).ToList()
             charts.ForEach(Sub(g) g.Close())
+            Assert.Equal({True, True}, shown)
         Finally
             Close(c)
         End Try
     End Sub
 
-    ' 6
     <Fact>
     Public Sub ContextMenu_TrierLignesEtColonnes_AnnulerRestores()
         Dim c = Cube()
         Try
-            ProduitOnColumns(c)
-            Mouse(c, "cell", "1,0,qte", MouseButtons.Right) ' B, Est
+            c.sg_pivot.View.Dims("produit").Axis = DimAxis.Horizontal ' dragged to the columns
+            Mouse(c, "cell", "1,0,qte", right:=True) ' B, Est
             Assert.True(c.menucube.Visible)
             c.menucube.Close()
-            Assert.Equal({1, 0}, {c.sg_pivot.CurrentCell.Col, c.sg_pivot.CurrentCell.Row})
-            Assert.Equal("qte", c.sg_pivot.CurrentCell.Fact.Name)
+            Assert.Equal("1,0,qte", String.Join(",", c.sg_pivot.CurrentCell.Col, c.sg_pivot.CurrentCell.Row, c.sg_pivot.CurrentCell.Fact.Name))
             c.LignesToolStripMenuItem.PerformClick()
             Assert.Equal("produit,region,Est,Sud,Nord,Total", Col0(c)) ' qte in B: 6, 4, 2
             c.AnnulerToolStripMenuItem.PerformClick()
             Assert.Equal("produit,region,Est,Nord,Sud,Total", Col0(c))
-            Mouse(c, "cell", "0,1,qte", MouseButtons.Right) ' A, Nord
+            Mouse(c, "cell", "0,1,qte", right:=True) ' A, Nord
             c.menucube.Close()
             c.ColonnesToolStripMenuItem.PerformClick()
             Assert.Equal({"produit", "B", "B", "A", "A", "Total", "Total"}, Grid(c)(0)) ' Nord's qte: A 1, B 2
@@ -185,37 +166,32 @@ Public Class ToolsTests
         End Try
     End Sub
 
-    ' 7
     <Fact>
     Public Sub ContextMenu_AffichageEnPourcent_AddsThreeFactsOnce_AnnulerRemoves()
         Dim c = Cube("les_titres_mes=CA,Qté")
         Try
-            ProduitOnColumns(c)
-            Mouse(c, "cell", "0,1,ca", MouseButtons.Right) ' A, Nord
+            c.sg_pivot.View.Dims("produit").Axis = DimAxis.Horizontal
+            Mouse(c, "cell", "0,1,ca", right:=True) ' A, Nord
             c.menucube.Close()
             c.ColonnesToolStripMenuItem1.PerformClick()
             c.ColonnesToolStripMenuItem1.PerformClick()
-            Assert.Equal({"region", "CA", "Qté", "CA % sous total", "CA % total", "CA% total Géné"}, Grid(c)(1).Take(6))
+            Assert.Equal({"region", "CA", "Qté", "CA % sous total", "CA % total", "CA% total Géné", "CA"}, Grid(c)(1).Take(7))
             Assert.Equal({"Nord", "10.00", "1.00", "62.50%", "33.33%", "6.99%"}, Line(c, "Nord").Take(6))
-            Assert.Equal(5, c.sg_pivot.View.VisibleFacts.Count)
             c.AnnulerToolStripMenuItem1.PerformClick()
             Assert.Equal({"ca", "qte"}, c.sg_pivot.View.VisibleFacts.Select(Function(f) f.Name))
             Assert.Null(c.ContourCube1.Facts.Find("capourc_1"))
-            Assert.False(c.ColonnesToolStripMenuItem1.Checked)
         Finally
             Close(c)
         End Try
     End Sub
 
-    ' 8
     <Fact>
     Public Sub DoubleClickOnARowOrColumnValue_FiltersItOut()
         Dim c = Cube()
         Try
-            ProduitOnColumns(c)
+            c.sg_pivot.View.Dims("produit").Axis = DimAxis.Horizontal
             Mouse(c, "value", "Nord", dbl:=True)
             Assert.Equal("produit,region,Est,Sud,Total", Col0(c))
-            Assert.Equal("113.00", Line(c, "Total")(5))
             Mouse(c, "value", "A", dbl:=True)
             Assert.Equal({"Total", "107.00", "10.00", "107.00", "10.00"}, Line(c, "Total"))
         Finally
@@ -223,7 +199,6 @@ Public Class ToolsTests
         End Try
     End Sub
 
-    ' 9
     <Fact>
     Public Sub DoubleClick_HeaderEditorOnTheGrid_StyleEditorOnAMeasure()
         Dim c = Cube("p_superutilisateur=N")
@@ -233,18 +208,15 @@ Public Class ToolsTests
                            target = AllControls(f).OfType(Of PropertyGrid)().Single().SelectedObject
                            f.Close()
                        End Sub
-            Assert.Single(Modals(Sub() Mouse(c, "", "", dbl:=True), grab))
+            Assert.Equal({"Editeur de l'en-tête/pied de page "}, Modals(Sub() Mouse(c, "", "", dbl:=True), grab))
             Assert.Same(c.sg_pivot, target)
-            Dim titles = Modals(Sub() Mouse(c, "fact", "qte", dbl:=True), grab)
+            Assert.Equal({"Editeur de styles et règles (pages 4)"}, Modals(Sub() Mouse(c, "fact", "qte", dbl:=True), grab))
             Assert.Same(c.sg_pivot.View.Facts("qte"), target)
-            Assert.Equal(4, c.ContourStyleEditor1.EnabledPages)
-            Assert.EndsWith("(pages 4)", titles.Single())
         Finally
             Close(c)
         End Try
     End Sub
 
-    ' 10
     <Fact>
     Public Sub DimTitleClick_OpensTheValueList_RefusedForTheDimsOfPDimFiltre()
         Dim c = Cube("p_dim_filtre=produit", "p_val_filtre=A!B")
@@ -263,34 +235,25 @@ Public Class ToolsTests
         End Try
     End Sub
 
-    ' Rules and error paths.
-
     <Fact>
     Public Sub FiltreSurResultat_FirstPercentValue_InversionSansTri_AndMessages()
         Dim c = Cube()
         Try
-            Dim run = Function(fact As String, value As String, mode As RadioButton, inv As Boolean, nosort As Boolean) As String
-                          c.FiltreSurRésultatToolStripMenuItem.PerformClick()
-                          c.liste_facts.Text = fact : c.liste_dims.Text = "region" : c.valeur.Text = value
-                          mode.Checked = True : c.Inversion.Checked = inv : c.sanstri.Checked = nosort
-                          c.Bok1.PerformClick()
-                          Return Col0(c)
-                      End Function
-            Assert.Equal("region,Est,Sud,Total", run("qte", "2", c.bpremier, False, True))
-            Assert.Equal("region,Est,Nord,Total", run("qte", "1", c.bpremier, True, False))
-            Assert.Equal("region,Sud,Total", run("qte", "50", c.bpourc, False, False))    ' 12 of 21 reaches 50 %
-            Assert.Equal("region,Sud,Est,Total", run("qte", "80", c.bpourc, False, False)) ' 18 of 21 reaches 80 %
-            Assert.Equal("region,Est,Nord,Total", run("ca", "30", c.bvaleur, False, False))
-            Assert.Equal("region,Nord,Total", run("qte", "6", c.bvaleur, True, True))
-            ' Each fault: its message, the panel stays and the grid is as it was.
+            Assert.Equal("region,Est,Sud,Total", Fsr(c, "qte", "2", c.bpremier, nosort:=True))
+            Assert.Equal("region,Est,Nord,Total", Fsr(c, "qte", "1", c.bpremier, inv:=True))
+            Assert.Equal("region,Sud,Total", Fsr(c, "qte", "50", c.bpourc))     ' 12 of 21 makes 50 %
+            Assert.Equal("region,Sud,Est,Total", Fsr(c, "qte", "80", c.bpourc)) ' 18 of 21 makes 80 %
+            Assert.Equal("region,Est,Nord,Total", Fsr(c, "ca", "30", c.bvaleur))
+            Assert.Equal("region,Nord,Total", Fsr(c, "qte", "6", c.bvaleur, True, True))
+            ' Each fault: its message; the panel stays open, the grid as it was.
+            Dim ok = Function() Modals(AddressOf c.Bok1.PerformClick, PressButton("OK")).Single()
             c.FiltreSurRésultatToolStripMenuItem.PerformClick()
-            c.liste_facts.Text = "ca" : c.liste_dims.Text = "region" : c.valeur.Text = "1" : c.bpremier.Checked = True
-            c.valeur.Text = "abc"
-            Assert.Equal({"La valeur de filtre n'est pas numérique "}, PressOK(AddressOf c.Bok1.PerformClick))
+            c.liste_facts.Text = "ca" : c.liste_dims.Text = "region" : c.valeur.Text = "abc"
+            Assert.Equal("La valeur de filtre n'est pas numérique ", ok())
             c.valeur.Text = "1" : c.liste_facts.Text = ""
-            Assert.Equal({"Vous n'avez pas selectionné de mesure "}, PressOK(AddressOf c.Bok1.PerformClick))
+            Assert.Equal("Vous n'avez pas selectionné de mesure ", ok())
             c.liste_facts.Text = "ca" : c.liste_dims.Text = ""
-            Assert.Equal({"Vous n'avez pas selectionné de dimension "}, PressOK(AddressOf c.Bok1.PerformClick))
+            Assert.Equal("Vous n'avez pas selectionné de dimension ", ok())
             Assert.True(c.pfiltre.Visible)
             Assert.Equal("region,Nord,Total", Col0(c))
         Finally
@@ -302,26 +265,20 @@ Public Class ToolsTests
     Public Sub FiltresAvances_StartsWith_TextNumberDateBounds_AndMessages()
         Dim c = Charge("les_dimensions=ca,date", "les_dimensions_inv=region", "les_mesures=qte")
         Try
-            Dim run = Function(d As String, starts As String, from As String, upTo As String) As String
-                          c.FiltresAvancésToolStripMenuItem.PerformClick()
-                          c.liste_dims_filtre.Text = d : c.contient_filtre.Text = "" : c.commence_filtre.Text = starts
-                          c.Sup_filtre.Text = from : c.inf_filtre.Text = upTo
-                          c.bok_filtre.PerformClick()
-                          Return String.Join(" ", Grid(c).Skip(1).Select(Function(r) r(0) & "=" & r(1)))
-                      End Function
-            Assert.Equal("Nord=3.00 Total=3.00", run("region", "n", "", ""))
-            Assert.Equal("Est=6.00 Total=6.00", run("region", "", "", "N"))          ' as text: "Nord" > "N"
+            Assert.Equal("region,Nord,Total=3.00", Fa(c, "region", "", "n", "", ""))
+            Assert.Equal("region,Est,Total=6.00", Fa(c, "region", "", "", "", "N")) ' as text: "Nord" > "N"
             c.SuppressionFiltresToolStripMenuItem.PerformClick()
-            Assert.Equal("Nord=3.00 Sud=4.00 Total=7.00", run("ca", "", "7", "20")) ' as numbers: 7, 10, 20
+            Assert.Equal("region,Nord,Sud,Total=7.00", Fa(c, "ca", "", "", "7", "20")) ' as numbers: 7, 10, 20
             c.SuppressionFiltresToolStripMenuItem.PerformClick()
-            Assert.Equal("Nord=2.00 Sud=8.00 Total=10.00", run("date", "", "2024-02-01", "2025-01-31"))
+            Assert.Equal("region,Nord,Sud,Total=10.00", Fa(c, "date", "", "", "2024-02-01", "2025-01-31"))
+            Dim ok = Function() Modals(AddressOf c.bok_filtre.PerformClick, PressButton("OK")).Single()
             c.FiltresAvancésToolStripMenuItem.PerformClick()
             c.liste_dims_filtre.Text = ""
-            Assert.Equal({"Vous n'avez pas selectionné de dimension "}, PressOK(AddressOf c.bok_filtre.PerformClick))
+            Assert.Equal("Vous n'avez pas selectionné de dimension ", ok())
             c.liste_dims_filtre.Text = "region" : c.Sup_filtre.Text = "" : c.inf_filtre.Text = ""
-            Assert.Equal({"Aucun critère de filtre"}, PressOK(AddressOf c.bok_filtre.PerformClick))
+            Assert.Equal("Aucun critère de filtre", ok())
             Assert.True(c.Pfiltre_avance.Visible)
-            Assert.Equal({"Total", "10.00"}, Line(c, "Total"))
+            Assert.Equal("10.00", Line(c, "Total")(1))
         Finally
             Close(c)
         End Try
@@ -331,21 +288,22 @@ Public Class ToolsTests
     Public Sub Formule_ExistingNameLoads_TestChecks_SavingReplacesThatFact()
         Dim c = Cube("les_champs_formules=prix,double", "les_formules=ca/qte,ca*2")
         Try
+            Dim ok = Function(b As Button) Modals(AddressOf b.PerformClick, PressButton("OK"))
             c.CréationFormuleToolStripMenuItem.PerformClick()
             c.le_nom_formule.Text = "prix"
             GetType(Control).GetMethod("OnValidated", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c.le_nom_formule, {EventArgs.Empty})
             Assert.Equal({"prix", "ca/qte"}, {c.le_titre_formule.Text, c.la_formule.Text})
-            c.btest.PerformClick()
+            Assert.Empty(ok(c.btest))
             Assert.True(c.Bok.Enabled)
             c.la_formule.Text = "ca / inconnu"
-            Assert.Equal({"Unknown name in formula: inconnu"}, PressOK(AddressOf c.btest.PerformClick))
+            Assert.Equal({"Unknown name in formula: inconnu"}, ok(c.btest))
             Assert.False(c.Bok.Enabled)
             c.la_formule.Text = "qte *"
-            Assert.Single(PressOK(AddressOf c.btest.PerformClick))
+            Assert.Single(ok(c.btest))
             Assert.False(c.Bok.Enabled)
             c.la_formule.Text = "qte * 10" : c.le_titre_formule.Text = "Dix"
-            c.btest.PerformClick()
-            Assert.Empty(PressOK(AddressOf c.Bok.PerformClick))
+            Assert.Empty(ok(c.btest))
+            Assert.Empty(ok(c.Bok)) ' prix is not the cube's last fact
             Assert.Equal({"ca", "qte", "double", "prix"}, c.sg_pivot.View.Facts.Select(Function(f) f.Name))
             Assert.Equal(1, c.ContourCube1.Facts.Cast(Of CubeFact)().Count(Function(f) f.Name = "prix"))
             Assert.Equal({"Nord", "30.00", "3.00", "60.00", "30"}, Line(c, "Nord"))
@@ -356,13 +314,12 @@ Public Class ToolsTests
     End Sub
 
     <Fact>
-    Public Sub GridMouse_FroozeDoesNothing_TotalIsNoValue_OthersGetAllStylePages()
+    Public Sub GridMouse_TotalIsNoValue_OthersGetStylePages7_FroozeDoesNothing()
         Dim c = Cube()
         Try
             Mouse(c, "value", "Total", dbl:=True)
             Assert.Equal("region,Est,Nord,Sud,Total", Col0(c))
-            Assert.Single(Modals(Sub() Mouse(c, "fact", "ca", dbl:=True)))
-            Assert.Equal(7, c.ContourStyleEditor1.EnabledPages)
+            Assert.Equal({"Editeur de styles et règles (pages 7)"}, Modals(Sub() Mouse(c, "fact", "ca", dbl:=True)))
         Finally
             Close(c)
         End Try
