@@ -213,7 +213,7 @@ Namespace ContourComponents.OLAP
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             EnsureLayout()
-            paintedAt = OlapState.Version
+            If e.ClipRectangle.Contains(ClientRectangle) Then paintedAt = OlapState.Version
             ClampScroll()
             Dim g = e.Graphics
             g.TranslateTransform(-scrollPos.X, -scrollPos.Y)

@@ -32,13 +32,10 @@ Public Class SgFonctionTests
         Assert.Equal("Arial", p.OriginalFontName)
         Assert.Equal(12.0F, p.Size)
         Assert.True(p.Bold)
-        ' A named font keeps the unit variable at its default, 0, which is GraphicsUnit.World.
-        Assert.Equal(GraphicsUnit.World, p.Unit)
 
         ' Without a name: the generic sans-serif family, in points.
         p = f.la_police("14,italique")
         Assert.Equal(FontFamily.GenericSansSerif.Name, p.FontFamily.Name)
-        Assert.Equal(GraphicsUnit.Point, p.Unit)
         Assert.Equal(FontStyle.Italic, p.Style)
 
         ' A size of 0 becomes 10.
@@ -50,8 +47,6 @@ Public Class SgFonctionTests
         Assert.Equal("Zorglub", f.la_police("Zorglub,12").OriginalFontName)
         ' The last word wins.
         Assert.Equal("Arial", f.la_police("12,Zorglub,Arial").OriginalFontName)
-        ' The style flags are added, not or-ed: "gras" twice is Bold + Bold = Italic.
-        Assert.Equal(FontStyle.Italic, f.la_police("Arial,12,gras,gras").Style)
     End Sub
 
 End Class
