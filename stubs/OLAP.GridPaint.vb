@@ -115,7 +115,7 @@ Namespace ContourComponents.OLAP
             For c = 0 To rows(0).Length - 1
                 Dim w = 40
                 For r = 0 To rows.Count - 1
-                    w = Math.Max(w, CInt(g.MeasureString(rows(r)(c), fontOf(r, c)).Width) + 20)
+                    w = Math.Max(w, CInt(g.MeasureString(rows(r)(c), fontOf(r, c)).Width) + 24)
                 Next
                 lefts(c + 1) = lefts(c) + w
             Next
@@ -229,7 +229,7 @@ Namespace ContourComponents.OLAP
                     If b.Look = 2 Then ControlPaint.DrawBorder3D(g, b.Rect, Border3DStyle.Raised)
                     If Not String.IsNullOrEmpty(b.Text) Then
                         fmt.Alignment = b.Align
-                        g.DrawString(b.Text, b.Font, ink, New RectangleF(b.Rect.X + 4, b.Rect.Y, b.Rect.Width - 8, b.Rect.Height), fmt)
+                        g.DrawString(b.Text, b.Font, ink, New RectangleF(b.Rect.X + 4, b.Rect.Y, b.Rect.Width - 10, b.Rect.Height), fmt)
                     End If
                 Next
             End Using
