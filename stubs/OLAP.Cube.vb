@@ -102,6 +102,14 @@ Namespace ContourComponents.OLAP
     Public Class NamedList(Of T As ContourField)
         Implements IEnumerable(Of T)
         Protected ReadOnly items As New List(Of T)
+        Private ReadOnly adopt As Action(Of T)
+
+        Public Sub New()
+        End Sub
+        ''' <summary>A list whose added fields are first handed to adopt (to learn their owner).</summary>
+        Friend Sub New(ByVal adopt As Action(Of T))
+            Me.adopt = adopt
+        End Sub
 
         Default Public Overloads ReadOnly Property Item(ByVal index As Integer) As T
             Get
@@ -124,11 +132,12 @@ Namespace ContourComponents.OLAP
             Next
             Return Nothing
         End Function
-        Public Overridable Sub Add(ByVal field As T)
+        Public Sub Add(ByVal field As T)
+            If adopt IsNot Nothing Then adopt(field)
             items.Add(field)
             Touch()
         End Sub
-        Public Overridable Sub Remove(ByVal field As T)
+        Public Sub Remove(ByVal field As T)
             items.Remove(field)
             Touch()
         End Sub
@@ -217,18 +226,6 @@ Namespace ContourComponents.OLAP
                 Return TypedValues(Cube.Table.Rows.Cast(Of DataRow)()).Select(Function(v) KeyText(v)).ToList()
             End Get
         End Property
-    End Class
-
-    Public Class CubeDims
-        Inherits NamedList(Of CubeDim)
-        Private ReadOnly owner As ContourCube
-        Friend Sub New(ByVal cube As ContourCube)
-            owner = cube
-        End Sub
-        Public Overrides Sub Add(ByVal field As CubeDim)
-            field.Cube = owner
-            MyBase.Add(field)
-        End Sub
     End Class
 
     Public Class CubeBaseFact
@@ -332,7 +329,7 @@ Namespace ContourComponents.OLAP
         Private m_source As Object
         Private m_member As String
         Private m_table As DataTable
-        Public ReadOnly Property Dims As CubeDims
+        Public ReadOnly Property Dims As NamedList(Of CubeDim)
         Public ReadOnly Property BaseFacts As New NamedList(Of CubeBaseFact)
         Public ReadOnly Property Facts As New NamedList(Of CubeFact)
         Public ReadOnly Property CalcContext As CalcContext
@@ -340,7 +337,7 @@ Namespace ContourComponents.OLAP
         Public Property Active As Boolean = True
 
         Public Sub New()
-            Dims = New CubeDims(Me)
+            Dims = New NamedList(Of CubeDim)(Sub(d) d.Cube = Me)
             CalcContext = New CalcContext(Me)
         End Sub
 

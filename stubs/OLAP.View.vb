@@ -63,18 +63,6 @@ Namespace ContourComponents.OLAP
         End Property
     End Class
 
-    Public Class SliceDims
-        Inherits NamedList(Of SliceDim)
-        Private ReadOnly owner As ContourSlice
-        Friend Sub New(ByVal slice As ContourSlice)
-            owner = slice
-        End Sub
-        Public Overrides Sub Add(ByVal field As SliceDim)
-            field.Slice = owner
-            MyBase.Add(field)
-        End Sub
-    End Class
-
     ''' <summary>
     ''' Per dim, the set of hidden values. FilterValue and Filter mark a pending state that Apply
     ''' commits; rows of hidden values leave every aggregate and every axis.
@@ -168,14 +156,14 @@ Namespace ContourComponents.OLAP
         Inherits Component
         Implements ISupportInitialize
         Private m_cube As ContourCube
-        Public ReadOnly Property Dims As SliceDims
+        Public ReadOnly Property Dims As NamedList(Of SliceDim)
         Public ReadOnly Property Views As New ContourViews
         Public ReadOnly Property DimensionsFilter As DimensionsFilter
         Public Property Active As Boolean = True
         Public Event Filtered As EventHandler
 
         Public Sub New()
-            Dims = New SliceDims(Me)
+            Dims = New NamedList(Of SliceDim)(Sub(d) d.Slice = Me)
             DimensionsFilter = New DimensionsFilter(Me)
         End Sub
 
@@ -400,18 +388,6 @@ Namespace ContourComponents.OLAP
         End Sub
     End Class
 
-    Public Class ViewFacts
-        Inherits NamedList(Of ViewFact)
-        Private ReadOnly owner As ContourView
-        Friend Sub New(ByVal view As ContourView)
-            owner = view
-        End Sub
-        Public Overrides Sub Add(ByVal field As ViewFact)
-            field.View = owner
-            MyBase.Add(field)
-        End Sub
-    End Class
-
     ''' <summary>The values of a cell or section: the dims fixed there and the facts computed there.</summary>
     Public Class Datapoint
         Friend ReadOnly Env As CalcEnv
@@ -623,7 +599,7 @@ Namespace ContourComponents.OLAP
         Private ReadOnly byCoords As New Dictionary(Of String, List(Of DataRow))
         Friend ReadOnly FactFilters As New Dictionary(Of String, FactFilterSpec)(StringComparer.OrdinalIgnoreCase)
         Public ReadOnly Property Dims As ViewDims
-        Public ReadOnly Property Facts As ViewFacts
+        Public ReadOnly Property Facts As NamedList(Of ViewFact)
         Public ReadOnly Property VerticalAxis As ViewAxis
         Public ReadOnly Property HorizontalAxis As ViewAxis
         Public Property Stylesheet As ContourStylesheet
@@ -631,7 +607,7 @@ Namespace ContourComponents.OLAP
 
         Public Sub New()
             Dims = New ViewDims(Me)
-            Facts = New ViewFacts(Me)
+            Facts = New NamedList(Of ViewFact)(Sub(f) f.View = Me)
             VerticalAxis = New ViewAxis(Me, DimAxis.Vertical)
             HorizontalAxis = New ViewAxis(Me, DimAxis.Horizontal)
         End Sub
