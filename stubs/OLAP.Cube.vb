@@ -307,9 +307,19 @@ Namespace ContourComponents.OLAP
         End Function
     End Class
 
+    ''' <summary>A component the designer initializes (BeginInit, EndInit), with nothing to do then.</summary>
+    Public Class DesignComponent
+        Inherits Component
+        Implements ISupportInitialize
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
+    End Class
+
     ''' <summary>Base of the cube: the MicroCube that holds it.</summary>
     Public Class NodeComponent
-        Inherits Component
+        Inherits DesignComponent
         Private m_micro As MicroCube
         Public Property Microcube As MicroCube
             Get
@@ -324,7 +334,6 @@ Namespace ContourComponents.OLAP
 
     Public Class ContourCube
         Inherits NodeComponent
-        Implements ISupportInitialize
 
         Private m_source As Object
         Private m_member As String
@@ -394,10 +403,6 @@ Namespace ContourComponents.OLAP
             Touch()
         End Sub
 
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
 End Namespace

@@ -7,8 +7,7 @@ Imports System.Drawing.Printing
 Namespace ContourComponents.OLAP
 
     Public Class ContourPDFReport
-        Inherits Component
-        Implements ISupportInitialize
+        Inherits DesignComponent
         Public Property Grid As ContourGrid
         ''' <summary>No dialog: the PDF takes the table as it is.</summary>
         Public Sub ShowReportPageSetup()
@@ -16,10 +15,6 @@ Namespace ContourComponents.OLAP
         ''' <summary>A PDF of the grid's title (when shown) and table.</summary>
         Public Sub Export(ByVal file As String)
             StandIns.TableWriter.WritePdf(file, If(Grid.TitleSettings.Visible, Grid.TitleSettings.Text, ""), Grid.BuildTable())
-        End Sub
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
     End Class
 
@@ -29,8 +24,7 @@ Namespace ContourComponents.OLAP
     End Class
 
     Public Class ContourPrintReport
-        Inherits Component
-        Implements ISupportInitialize
+        Inherits DesignComponent
         Public Property Grid As ContourGrid
         Public ReadOnly Property PageSettings As New ReportPageSettings
 
@@ -67,15 +61,10 @@ Namespace ContourComponents.OLAP
                 dlg.ShowDialog()
             End Using
         End Sub
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
     Public Class ContourHeaderFooterEditor
-        Inherits Component
-        Implements ISupportInitialize
+        Inherits DesignComponent
         Private Shared expandable As Boolean
         Public Property Caption As String
         Public Property EditValue As Object
@@ -112,10 +101,6 @@ Namespace ContourComponents.OLAP
             Return Caption
         End Function
 
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
     ''' <summary>The same window on a fact; its title also shows EnabledPages.</summary>

@@ -63,8 +63,7 @@ Namespace ContourComponents.OLAP
     End Class
 
     Public Class ContourStyleHolder
-        Inherits Component
-        Implements ISupportInitialize
+        Inherits DesignComponent
         Public ReadOnly Property Styles As New ContourStyles
         ''' <summary>Adds the standard styles that are not there yet.</summary>
         Public Sub PopulateWithStandardStyles(ByVal keepExisting As Boolean)
@@ -72,15 +71,10 @@ Namespace ContourComponents.OLAP
                 If Styles(name) Is Nothing Then Styles.Add(New ContourStyle(name))
             Next
         End Sub
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
     Public Class ContourStylesheet
-        Inherits Component
-        Implements ISupportInitialize
+        Inherits DesignComponent
         Public ReadOnly Property Rules As New List(Of StyleRule)
         Public Property StyleHolder As ContourStyleHolder
         ''' <summary>The back colour of the first rule whose condition holds for the value.</summary>
@@ -90,10 +84,6 @@ Namespace ContourComponents.OLAP
             Next
             Return Color.Empty
         End Function
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
 End Namespace

@@ -153,8 +153,7 @@ Namespace ContourComponents.OLAP
     End Class
 
     Public Class ContourSlice
-        Inherits Component
-        Implements ISupportInitialize
+        Inherits DesignComponent
         Private m_cube As ContourCube
         Public ReadOnly Property Dims As NamedList(Of SliceDim)
         Public ReadOnly Property Views As New ContourViews
@@ -183,10 +182,6 @@ Namespace ContourComponents.OLAP
             RaiseEvent Filtered(Me, EventArgs.Empty)
         End Sub
 
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
     Public Class ViewDim
