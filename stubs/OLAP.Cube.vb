@@ -69,9 +69,9 @@ Namespace ContourComponents.OLAP
     Public Class ContourField
         Private m_caption As String
         Public Overridable Property Name As String
-        Public Overridable Property Caption As String
+        Public Property Caption As String
             Get
-                If String.IsNullOrEmpty(m_caption) Then Return Name
+                If String.IsNullOrEmpty(m_caption) Then Return DefaultCaption()
                 Return m_caption
             End Get
             Set(ByVal value As String)
@@ -89,6 +89,10 @@ Namespace ContourComponents.OLAP
                 Return m_caption
             End Get
         End Property
+        ''' <summary>The caption shown when none is set: the name, or a view field's cube field's caption.</summary>
+        Friend Overridable Function DefaultCaption() As String
+            Return Name
+        End Function
         Public Overrides Function ToString() As String
             Return Name
         End Function

@@ -197,16 +197,9 @@ Namespace ContourComponents.OLAP
             Me.View = view
         End Sub
 
-        Public Overrides Property Caption As String
-            Get
-                If Not String.IsNullOrEmpty(OwnCaption) Then Return OwnCaption
-                If CubeDim IsNot Nothing Then Return CubeDim.Caption
-                Return Name
-            End Get
-            Set(ByVal value As String)
-                MyBase.Caption = value
-            End Set
-        End Property
+        Friend Overrides Function DefaultCaption() As String
+            Return If(CubeDim Is Nothing, Name, CubeDim.Caption)
+        End Function
         Public Property Format As String
             Get
                 If String.IsNullOrEmpty(m_format) AndAlso CubeDim IsNot Nothing Then Return CubeDim.Format
@@ -345,16 +338,9 @@ Namespace ContourComponents.OLAP
                 Touch()
             End Set
         End Property
-        Public Overrides Property Caption As String
-            Get
-                If Not String.IsNullOrEmpty(OwnCaption) Then Return OwnCaption
-                If CubeFact IsNot Nothing Then Return CubeFact.Caption
-                Return Name
-            End Get
-            Set(ByVal value As String)
-                MyBase.Caption = value
-            End Set
-        End Property
+        Friend Overrides Function DefaultCaption() As String
+            Return If(CubeFact Is Nothing, Name, CubeFact.Caption)
+        End Function
         Public ReadOnly Property CubeFact As CubeFact
             Get
                 If View Is Nothing OrElse View.Cube Is Nothing Then Return Nothing
