@@ -817,6 +817,10 @@ Public Class graphique
     Private Sub PdfToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PdfToolStripMenuItem.Click
         ExportToPdf()
     End Sub
+
+    Private Sub ImageToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImageToolStripMenuItem.Click
+        ExportTo("Image", "PNG Images (*.png)|*.png", "IMAGE")
+    End Sub
 #End Region
 
 #Region "Export_To"
@@ -886,6 +890,7 @@ Public Class graphique
             Case "XLS"
                 Chartcontrol1.ExportToXls(fileName)
             Case "IMAGE"
+                Chartcontrol1.ExportToImage(fileName, Imaging.ImageFormat.Png)
         End Select
         Cursor.Current = lastCursor
     End Sub

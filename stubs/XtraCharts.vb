@@ -2,7 +2,7 @@
 ' control that src/graphique.vb draws the pivot data with. No package registry serves it, so this
 ' file gives the types and members graphique uses: a WinForms control that draws lines, bars, areas
 ' and pies plainly with GDI+, prints through a PrintPreviewDialog and exports its titles, series and
-' points as a table through StandIns.TableWriter (HTML, MHT, PDF, XLS).
+' points as a table through StandIns.TableWriter (HTML, MHT, PDF, XLS), or as an image of its drawing.
 Imports System.Collections.ObjectModel
 Imports System.ComponentModel
 Imports System.Drawing.Drawing2D
@@ -615,6 +615,16 @@ Namespace DevExpress.XtraCharts
 
         Public Sub ExportToXls(filePath As String)
             TableWriter.WriteXls(filePath, TitleText(), TableRows())
+        End Sub
+
+        ''' <summary>The chart as the control draws it, as an image of its size in the given format.</summary>
+        Public Sub ExportToImage(filePath As String, format As Imaging.ImageFormat)
+            Using bmp As New Bitmap(Math.Max(ClientSize.Width, 1), Math.Max(ClientSize.Height, 1))
+                Using g = Graphics.FromImage(bmp)
+                    Render(g, New Rectangle(Point.Empty, bmp.Size))
+                End Using
+                bmp.Save(filePath, format)
+            End Using
         End Sub
 
         ''' <summary>The chart titles on one line.</summary>

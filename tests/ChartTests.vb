@@ -143,10 +143,11 @@ Public Class ChartTests
     End Sub
 
     <Fact>
-    Public Sub Export_WritesHtmlExcelPdfMht_AndCancelWritesNothing()
+    Public Sub Export_WritesHtmlExcelPdfMhtPng_AndCancelWritesNothing()
         Dim dir = Path.Combine(Path.GetTempPath(), "chart_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         Dim f = Function(name As String) Path.Combine(dir, name)
+        Dim size As Size
         WithChart(Sub(c, g)
                       Dim cwd = Directory.GetFiles(".")
                       Answer(PressButton("Cancel"))
@@ -161,6 +162,9 @@ Public Class ChartTests
                       g.PdfToolStripMenuItem.PerformClick()
                       Answer(TypeFileName(f("g.mht")))
                       g.ExportToMht()
+                      Answer(TypeFileName(f("g.png")))
+                      g.ImageToolStripMenuItem.PerformClick()
+                      size = g.ChartControl1.ClientSize
                   End Sub, ByRegionAndDate)
         Try
             Dim html = File.ReadAllText(f("g.html"))
@@ -176,6 +180,12 @@ Public Class ChartTests
             Assert.StartsWith("MIME-Version: 1.0", mht)
             Dim part = mht.Split({"Content-Location: chart.htm"}, StringSplitOptions.None)(1).Split("-"c)(0)
             Assert.Contains("<tr><td>Est</td><td>0</td><td>100</td></tr>", Text.Encoding.UTF8.GetString(Convert.FromBase64String(part)))
+            Using png As New Bitmap(f("g.png"))
+                Assert.Equal(Imaging.ImageFormat.Png.Guid, png.RawFormat.Guid)
+                Assert.Equal(size, png.Size)
+                ' Not blank: pixels sampled across the image show more than the background and one ink.
+                Assert.True(Enumerable.Range(0, png.Width * png.Height \ 97).Select(Function(i) png.GetPixel(i * 97 Mod png.Width, i * 97 \ png.Width).ToArgb()).Distinct().Count() > 2)
+            End Using
         Finally
             Directory.Delete(dir, True)
         End Try
