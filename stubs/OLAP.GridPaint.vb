@@ -1,7 +1,8 @@
 ' Stand-in for ContourComponents.OLAP (a pivot grid library that no registry serves): the grid
 ' control's drawing and mouse handling, a plain drawing of the header, title, outside bar, dim titles
-' and BuildTable()'s table; a click sets CurrentCell or opens a dim's filter, a double-click raises
-' the grid's events. Written from how src/ uses the grid.
+' and BuildTable()'s table; a click sets CurrentCell or opens a dim's filter, a dim title dragged
+' onto the outside bar, the rows or the columns moves that dim there, a double-click raises the
+' grid's events. Written from how src/ uses the grid.
 <Assembly: Runtime.CompilerServices.InternalsVisibleTo("Tests")>
 
 Namespace ContourComponents.OLAP
@@ -29,6 +30,10 @@ Namespace ContourComponents.OLAP
 
         ''' <summary>The boxes of the last layout, in content coordinates (before scrolling).</summary>
         Friend ReadOnly Boxes As New List(Of GridBox)
+        ''' <summary>Where a dragged dim title may be dropped, in content coordinates, and the axis it goes to.</summary>
+        Private ReadOnly dropZones As New List(Of Tuple(Of Rectangle, DimAxis))
+        ''' <summary>The dim title under the left button, from its press to its release.</summary>
+        Private pressed As GridBox
         Private layoutKey As String
         Private contentSize As Size
         Private scrollPos As Point
@@ -60,6 +65,7 @@ Namespace ContourComponents.OLAP
             If boldFont IsNot Nothing Then boldFont.Dispose()
             boldFont = New Font(Font, FontStyle.Bold)
             Boxes.Clear()
+            dropZones.Clear()
             Using bmp As New Bitmap(1, 1), g = Graphics.FromImage(bmp)
                 BuildLayout(g)
             End Using
@@ -123,12 +129,15 @@ Namespace ContourComponents.OLAP
             ' The dim titles of the rows, then those of the columns over the data part.
             Dim rowDims = v.VerticalAxis.Dims
             Dim colDims = v.HorizontalAxis.Dims
+            Dim titlesTop = y
+            Dim colTitlesLeft = lefts(headCols)
             If rowDims.Count + colDims.Count > 0 Then
                 x = 4
                 For Each d In rowDims
                     x = AddDimTitle(g, d, x, y, titleH)
                 Next
                 x = Math.Max(If(rowDims.Count > 0, x + 12, 4), lefts(headCols))
+                colTitlesLeft = x
                 For Each d In colDims
                     x = AddDimTitle(g, d, x, y, titleH)
                 Next
@@ -172,6 +181,15 @@ Namespace ContourComponents.OLAP
                 End While
             Next
             bar.Rect.Width = Math.Max(width, lefts(lefts.Length - 1) + 4)
+
+            ' Drop zones: the outside bar; the row dims' titles, the row dims' captions and the row
+            ' headers; the column dims' titles and the column header rows.
+            Dim captionsTop = y + (headRows - 1) * rowHeight
+            dropZones.Add(Tuple.Create(bar.Rect, DimAxis.Outside))
+            dropZones.Add(Tuple.Create(Rectangle.FromLTRB(0, titlesTop, colTitlesLeft, y), DimAxis.Vertical))
+            dropZones.Add(Tuple.Create(Rectangle.FromLTRB(0, captionsTop, lefts(headCols), y + rows.Count * rowHeight), DimAxis.Vertical))
+            dropZones.Add(Tuple.Create(Rectangle.FromLTRB(colTitlesLeft, titlesTop, bar.Rect.Right, y), DimAxis.Horizontal))
+            dropZones.Add(Tuple.Create(Rectangle.FromLTRB(lefts(headCols), y, bar.Rect.Right, captionsTop + rowHeight), DimAxis.Horizontal))
         End Sub
 
         ''' <summary>Header lines in Header.Font, Header.Height tall or more.</summary>
@@ -254,9 +272,17 @@ Namespace ContourComponents.OLAP
             Return Boxes.LastOrDefault(Function(b) b.Kind <> "" AndAlso b.Rect.Contains(q))
         End Function
 
+        ''' <summary>The axis of the drop zone under a point of the control, or Nothing.</summary>
+        Private Function DropAxis(ByVal p As Point) As DimAxis?
+            EnsureLayout()
+            Dim q As New Point(p.X + scrollPos.X, p.Y + scrollPos.Y)
+            Dim zone = dropZones.FirstOrDefault(Function(z) z.Item1.Contains(q))
+            Return If(zone Is Nothing, CType(Nothing, DimAxis?), zone.Item2)
+        End Function
+
         ''' <summary>
-        ''' A click on a data cell makes it the current cell before MouseDown is raised; a left click
-        ''' on a dim title raises BeforeOpenFilter and, still allowed, opens the dim's filter.
+        ''' A click on a data cell makes it the current cell before MouseDown is raised; a left press
+        ''' on a dim title starts what its release decides (OnMouseUp).
         ''' </summary>
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             lastMouse = e.Location
@@ -268,11 +294,38 @@ Namespace ContourComponents.OLAP
                 CurrentCell.Fact = hit.Fact
             End If
             MyBase.OnMouseDown(e)
-            If hit IsNot Nothing AndAlso hit.Kind = "dimtitle" AndAlso e.Button = MouseButtons.Left AndAlso e.Clicks < 2 Then
-                Dim args As New DimHandleEventArgs(hit.Dim)
+            If hit IsNot Nothing AndAlso hit.Kind = "dimtitle" AndAlso e.Button = MouseButtons.Left AndAlso e.Clicks < 2 Then pressed = hit
+            Invalidate()
+        End Sub
+
+        ''' <summary>
+        ''' The release of a pressed dim title: on that title, a click (BeforeOpenFilter, then, still
+        ''' allowed, the dim's filter); over a drop zone of another axis, the dim moves there if the
+        ''' grid's locks allow it; anywhere else, nothing.
+        ''' </summary>
+        Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
+            MyBase.OnMouseUp(e)
+            Dim start = pressed
+            pressed = Nothing
+            If start Is Nothing OrElse e.Button <> MouseButtons.Left Then Return
+            Dim hit = HitTest(e.Location)
+            If hit IsNot Nothing AndAlso hit.Kind = "dimtitle" AndAlso hit.Dim Is start.Dim Then
+                Dim args As New DimHandleEventArgs(start.Dim)
                 RaiseEvent BeforeOpenFilter(Me, args)
-                If args.AllowDefaultHandling AndAlso DimFilter.AllowFilter Then OpenFilter(hit.Dim)
+                If args.AllowDefaultHandling AndAlso DimFilter.AllowFilter Then OpenFilter(start.Dim)
+                Return
             End If
+            Dim target = DropAxis(e.Location)
+            Dim from = start.Dim.Axis
+            If Not target.HasValue OrElse target.Value = from Then Return
+            If from = DimAxis.Outside OrElse target.Value = DimAxis.Outside Then
+                If Not AllowDimOutside Then Return
+            ElseIf Not AllowPivot Then
+                Return
+            End If
+            If target.Value = DimAxis.Vertical AndAlso Not AllowDimVertical Then Return
+            If target.Value = DimAxis.Horizontal AndAlso Not AllowDimHorizontal Then Return
+            start.Dim.Axis = target.Value
             Invalidate()
         End Sub
 

@@ -22,13 +22,21 @@ Public Class ToolsTests
         Return String.Join(",", Grid(c).Select(Function(r) r(0))) & "=" & Line(c, "Total")(1)
     End Function
 
-    ''' <summary>A click or double-click on the grid at LayoutPoint(kind, key); kind "": an empty corner.</summary>
-    Private Shared Sub Mouse(c As sg_cube, kind As String, key As String, Optional dbl As Boolean = False, Optional right As Boolean = False)
+    ''' <summary>
+    ''' A click or double-click on the grid at LayoutPoint(kind, key); kind "": an empty corner.
+    ''' With dropKind, the button goes up at LayoutPoint(dropKind, dropKey): a drag.
+    ''' </summary>
+    Private Shared Sub Mouse(c As sg_cube, kind As String, key As String, Optional dbl As Boolean = False, Optional right As Boolean = False,
+                             Optional dropKind As String = Nothing, Optional dropKey As String = Nothing)
         Dim g = c.sg_pivot
         Dim p = If(kind = "", New Point(g.ClientSize.Width - 5, g.ClientSize.Height - 5), g.LayoutPoint(kind, key))
+        Dim q = If(dropKind Is Nothing, p, g.LayoutPoint(dropKind, dropKey))
         Assert.NotEqual(Point.Empty, p)
+        Assert.NotEqual(Point.Empty, q)
         Dim f = BindingFlags.Instance Or BindingFlags.NonPublic
-        GetType(ContourGrid).GetMethod("OnMouseDown", f).Invoke(g, {New MouseEventArgs(If(right, MouseButtons.Right, MouseButtons.Left), 1, p.X, p.Y, 0)})
+        Dim button = If(right, MouseButtons.Right, MouseButtons.Left)
+        GetType(ContourGrid).GetMethod("OnMouseDown", f).Invoke(g, {New MouseEventArgs(button, 1, p.X, p.Y, 0)})
+        GetType(ContourGrid).GetMethod("OnMouseUp", f).Invoke(g, {New MouseEventArgs(button, 1, q.X, q.Y, 0)})
         If dbl Then GetType(ContourGrid).GetMethod("OnDoubleClick", f).Invoke(g, {EventArgs.Empty})
     End Sub
 
@@ -219,6 +227,20 @@ Public Class ToolsTests
             Assert.Single(Modals(Sub() Mouse(c, "dimtitle", "region"), AddressOf UncheckNord))
             Assert.Equal("region,Est,Sud,Total=113.00", Shown(c))
             Assert.Empty(Modals(Sub() Mouse(c, "dimtitle", "produit")))
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DimTitleDraggedOntoTheColumns_MovesTheDim_ButNotWithPFrooze()
+        Run("les_dimensions=produit!O", Sub(c)
+            Mouse(c, "dimtitle", "produit", dropKind:="fact", dropKey:="ca")
+            Assert.Equal(DimAxis.Horizontal, c.sg_pivot.View.Dims("produit").Axis)
+            Assert.Equal({"A", "A", "B", "B"}, Grid(c)(0).Skip(1))
+            Assert.Equal({"Sud", "6.00", "8.00", "7.00", "4.00"}, Line(c, "Sud"))
+        End Sub)
+        Run("p_frooze=O", Sub(c)
+            Mouse(c, "dimtitle", "produit", dropKind:="fact", dropKey:="ca")
+            Assert.Equal(DimAxis.Outside, c.sg_pivot.View.Dims("produit").Axis)
         End Sub)
     End Sub
 
