@@ -265,17 +265,21 @@ Namespace ContourComponents.OLAP
                                   Math.Max(0, Math.Min(scrollPos.Y, contentSize.Height - ClientSize.Height)))
         End Sub
 
+        ''' <summary>A point of the control in content coordinates of the current layout.</summary>
+        Private Function ContentPoint(ByVal p As Point) As Point
+            EnsureLayout()
+            Return New Point(p.X + scrollPos.X, p.Y + scrollPos.Y)
+        End Function
+
         ''' <summary>The box under a point of the control that the mouse acts on, or Nothing.</summary>
         Private Function HitTest(ByVal p As Point) As GridBox
-            EnsureLayout()
-            Dim q As New Point(p.X + scrollPos.X, p.Y + scrollPos.Y)
+            Dim q = ContentPoint(p)
             Return Boxes.LastOrDefault(Function(b) b.Kind <> "" AndAlso b.Rect.Contains(q))
         End Function
 
         ''' <summary>The axis of the drop zone under a point of the control, or Nothing.</summary>
         Private Function DropAxis(ByVal p As Point) As DimAxis?
-            EnsureLayout()
-            Dim q As New Point(p.X + scrollPos.X, p.Y + scrollPos.Y)
+            Dim q = ContentPoint(p)
             Dim zone = dropZones.FirstOrDefault(Function(z) z.Item1.Contains(q))
             Return If(zone Is Nothing, CType(Nothing, DimAxis?), zone.Item2)
         End Function
