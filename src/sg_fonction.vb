@@ -94,6 +94,9 @@ Imports System.Drawing
         End If
 		
 		
+        ' As in lookup, an empty separator stands for the default "|"; searching for "" would
+        ' never move past pos.
+        If separateur = "" Then separateur = "|"
         pos = 1
         taille = Len(separateur)
 		
@@ -177,36 +180,42 @@ erreur:
 
         Dim vta_font_style As System.Drawing.FontStyle
 
-        Dim valeur_taille_police As Single
+        ' Without a size in the options the font gets the default size, 10.
+        Dim valeur_taille_police As Single = 10
         ' Pour toutes les options de la police ( séparées par des virgules i.e : "Arial Narrow,10,gras"
         For i = 0 To UBound(ta_options)
             Try
                 ' Only the first character is tested; a token that then fails to convert is
                 ' reported by the catch below and the other tokens are still read.
                 If IsNumeric(Left$(ta_options(i), 1)) Then ' C'est la taille !!
-                    ' The text is converted with the current culture, so a dot is turned into a
-                    ' comma first: "10.5" becomes "10,5".
-                    valeur_taille_police = Replace(ta_options(i), ".", ",")
+                    ' A dot or a comma marks the decimals, whatever the culture: "10.5" and
+                    ' "10,5" both give 10.5.
+                    valeur_taille_police = Single.Parse(Replace(ta_options(i), ",", "."), Globalization.CultureInfo.InvariantCulture)
                     If valeur_taille_police = 0 Then   ' Valeur de la taille pas entrée ( la bonne )
                         valeur_taille_police = 10
                     End If
                 Else
                     If LCase(ta_options(i)) = "gras" Then
                         If style_gras = False Then
-                            ' Styles are built by adding flag values onto Regular, which is 0.
+                            ' Styles are built by adding flag values onto Regular, which is 0;
+                            ' each flag is added once, however often its word is given.
                             vta_font_style += System.Drawing.FontStyle.Bold
+                            style_gras = True
                         End If
                     ElseIf LCase(ta_options(i)) = "souligne" Then
                         If style_souligne = False Then
                             vta_font_style += System.Drawing.FontStyle.Underline
+                            style_souligne = True
                         End If
                     ElseIf LCase(ta_options(i)) = "italique" Then
                         If style_italique = False Then
                             vta_font_style += System.Drawing.FontStyle.Italic
+                            style_italique = True
                         End If
                     ElseIf LCase(ta_options(i)) = "barre" Then
                         If style_barre = False Then
                             vta_font_style += System.Drawing.FontStyle.Strikeout
+                            style_barre = True
                         End If
                     ElseIf LCase(ta_options(i)) = "regular" Then
                     Else    ' Nom de la police
@@ -223,7 +232,7 @@ erreur:
 
         Dim taPoliceObjet As Font
         Dim taFontFamily As FontFamily = FontFamily.GenericSansSerif
-        Dim taGraphicsUnit As GraphicsUnit
+        Dim taGraphicsUnit As GraphicsUnit = GraphicsUnit.Point
 
         ' If the font cannot be built, the message is shown and Nothing is returned.
         Try
