@@ -308,12 +308,12 @@ Public Class graphique
 
             ' When the first vertical dimension has totals, the last section holds the total and
             ' is left out. For example, 5 sections give 4 series.
-            If Dimension2 Is Nothing Or Dimension2.NoTotals Then
+            If Dimension2 Is Nothing OrElse Dimension2.NoTotals Then
             Else
                 rows_total = rows_total - 1
             End If
 
-            If Dimension1 Is Nothing Or Dimension1.NoTotals Then
+            If Dimension1 Is Nothing OrElse Dimension1.NoTotals Then
             Else
                 Facts0 = Facts0 - 1
             End If
@@ -605,7 +605,7 @@ Public Class graphique
 
         ' With totals on the first dimension, the trailing total section is dropped. For example,
         ' 6 sections give 5 points.
-        If Dimension Is Nothing Or Dimension.NoTotals Then
+        If Dimension Is Nothing OrElse Dimension.NoTotals Then
         Else
             Elements = Elements - 1
         End If
@@ -618,9 +618,8 @@ Public Class graphique
 
                 mon_txt = ConcatenateDimValues(Axis.Sections(CInt(i)))
 
-                ' For the horizontal axis the cell read is Cell(i, Opposite). For the vertical
-                ' axis ClosedDimensions ends as i and la_ligne stays 0, so the cell read is
-                ' Cell(i, 0).
+                ' For the horizontal axis the cell read is Cell(i, Opposite); for the vertical
+                ' axis it is Cell(Opposite, i).
                 If Axis Is Axis.View.HorizontalAxis Then
                     ClosedDimensions = i
                 Else
@@ -629,7 +628,7 @@ Public Class graphique
                 If Axis Is Axis.View.HorizontalAxis Then
                     la_ligne = Opposite
                 Else
-                    ClosedDimensions = i
+                    la_ligne = i
                 End If
                 Dim my_result As CalcResult
                 my_result = Axis.View.Cell(CInt(ClosedDimensions), CInt(la_ligne)).Datapoint.GetFactValue(Fact)
@@ -670,8 +669,8 @@ Public Class graphique
                 result += CType(axis.Dims(i), CubeField).DisplayLabel
 
             End If
-            Return result
         Next
+        Return result
     End Function
     ''' <summary>
     ''' Collects labels by date modifier, then builds the result from the modifier of the last
@@ -768,7 +767,7 @@ Public Class graphique
             ViewDimens = Dimension.SliceDim.CubeDim
 
             If Dimension.CubeDim.FieldType = CubeFieldType.Date Or Dimension.CubeDim.FieldType = CubeFieldType.DateAndTime Then
-                sub_value = section.Datapoint.GetDimValue(CType(Dimension, ContourField).Name).ToString.Chars("D")
+                sub_value = section.Datapoint.GetDimValue(CType(Dimension, ContourField).Name).ToShortDateString
             Else
                 sub_value = section.Datapoint.GetDimValue(CType(Dimension, ContourField).Name).ToString
             End If
@@ -783,7 +782,7 @@ Public Class graphique
 
         Next
 
-        If ViewDimens Is Nothing And Not month1 = "" And ViewDimens.Modifier = DimModifier.Month Then
+        If Not ViewDimens Is Nothing And Not month1 = "" And ViewDimens.Modifier = DimModifier.Month Then
             sub_value = month1 & " " & year1
         ElseIf Not ViewDimens Is Nothing And Not quarter = "" And ViewDimens.Modifier = DimModifier.Quarter Then
             ' Quarter value 3 and year value 2015 give "Q3 2015".
@@ -792,7 +791,7 @@ Public Class graphique
         Return sub_value
     End Function
     Function MonthName(ByVal number As Long)
-
+        Return DateAndTime.MonthName(CInt(number))
     End Function
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Call charge_graphique()
@@ -922,7 +921,7 @@ Public Class graphique
     Private Sub OpenFile(ByVal fileName As String)
         ' Opens the exported file with its default application. If no application can open it, a
         ' message is shown instead of an exception.
-        If MsgBox("Voulez-vous ouvrir ce fichier ?", "Export To...", MessageBoxButtons.YesNo) = MsgBoxResult.Yes Then
+        If MsgBox("Voulez-vous ouvrir ce fichier ?", MsgBoxStyle.YesNo, "Export To...") = MsgBoxResult.Yes Then
             Try
                 Dim process As New Process()
                 process.StartInfo.FileName = fileName
@@ -930,7 +929,7 @@ Public Class graphique
                 process.StartInfo.WindowStyle = ProcessWindowStyle.Normal
                 process.Start()
             Catch
-                MsgBox("Impossible de trouver une application pour ouvrir ce fichier", Application.ProductName, MessageBoxButtons.OK)
+                MsgBox("Impossible de trouver une application pour ouvrir ce fichier", MsgBoxStyle.OkOnly, Application.ProductName)
             End Try
         End If
     End Sub

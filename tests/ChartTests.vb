@@ -203,13 +203,21 @@ Public Class ChartTests
                                              End Sub
                           t.Start()
                           g.MultiplyDimensionsChart_Section(c.sg_pivot)
+                          ' Rows are (region, date): a series per sale, none for the regions' totals;
+                          ' points per (year, month) column, no totals, 0 where the grid is blank.
+                          Dim series = Drawn(g)
+                          Assert.Equal({"Est", "Nord", "Nord", "Sud", "Sud", "Sud"}, series.Select(Function(s) s.Split(":"c)(0)))
+                          Assert.Equal({ViewType.Line}, Types(g))
+                          Assert.EndsWith(": 2024: 1=10 2024: 2=0 2025: 1=0 2025: 2=0 2025: 3=0", series(1))
+                          ' With no dim on the columns: one series named after both row dims, a
+                          ' point per row section without total, read down the only column.
+                          c.sg_pivot.View.Dims("Annee").Axis = DimAxis.Outside
+                          c.sg_pivot.View.Dims("Mois").Axis = DimAxis.Outside
+                          g.MultiplyDimensionsChart_Section(c.sg_pivot)
+                          Dim one = g.ChartControl1.Series.Single()
+                          Assert.Equal("Région: date", one.Name)
+                          Assert.Equal({100.0, 10, 20, 1, 5, 7}, one.Points.Select(Function(p) CDbl(p.Values(0))))
                       End Using
-                      ' Rows are (region, date): a series per sale, none for the regions' totals;
-                      ' points per (year, month) column, no totals, 0 where the grid is blank.
-                      Dim series = Drawn(g)
-                      Assert.Equal({"Est", "Nord", "Nord", "Sud", "Sud", "Sud"}, series.Select(Function(s) s.Split(":"c)(0)))
-                      Assert.Equal({ViewType.Line}, Types(g))
-                      Assert.EndsWith(": 2024: 1=10 2024: 2=0 2025: 1=0 2025: 2=0 2025: 3=0", series(1))
                   End Sub, ByRegionAndDate)
     End Sub
 
