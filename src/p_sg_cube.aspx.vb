@@ -127,11 +127,12 @@ Partial Class sg_cube
                         MicroCube.SaveMetadata(sg_pivot.View.Cube, fileName)
                     Case "CUBEL"
 
-                        ' The current grid is taken off the form because it is replaced by the
-                        ' grid that belongs to the loaded cube.
+                        ' The file is read first, so a file that fails to load leaves the grid
+                        ' in place. The current grid is then taken off the form because it is
+                        ' replaced by the grid that belongs to the loaded cube.
+                        Dim mcb As MicroCube = MicroCube.LoadCube(fileName)
                         Me.Controls.Remove(sg_pivot)
                         sg_pivot = Nothing
-                        Dim mcb As MicroCube = MicroCube.LoadCube(fileName)
                         sg_pivot = New ContourGrid()
                         ' When the first slice has more than one view, the second view's grid is
                         ' used; otherwise the only view's grid is used.
@@ -161,12 +162,12 @@ Partial Class sg_cube
                         mcb = Nothing
                     Case "CUBELS"
 
+                        ' Only the layout is loaded here, and the data is bound on the next step.
+                        ' As above, the file is read before the current grid is taken off.
+                        Dim mcb As MicroCube = MicroCube.LoadMetadata(fileName)
                         Me.Controls.Remove(sg_pivot)
                         sg_pivot = Nothing
                         sg_pivot = New ContourGrid()
-
-                        ' Only the layout is loaded here, and the data is bound on the next step.
-                        Dim mcb As MicroCube = MicroCube.LoadMetadata(fileName)
                         If mcb.Cube.Slices(0).Views.Count > 1 Then
                             sg_pivot = mcb.Cube.Slices(0).Views(1).Client
                         Else
@@ -194,8 +195,8 @@ Partial Class sg_cube
                         sg_pivot.Active = True
                         sg_pivot.Header.AboveTitle = True
                 End Select
-                ' Must run on every path that started the thread; it blocks until StartExport
-                ' returns.
+                ' Must run on every path that started the thread (the Catch below runs it on a
+                ' failure); it blocks until StartExport returns.
                 EndExport()
                 Cursor.Current = cur
 
@@ -205,6 +206,9 @@ Partial Class sg_cube
                 End If
             End If
         Catch ex As Exception
+            ' A failure stops the helper thread and puts the cursor back too.
+            If thread IsNot Nothing Then EndExport()
+            Cursor.Current = Cursors.Default
             MsgBox(ex.Message)
         End Try
     End Sub

@@ -602,6 +602,7 @@ Partial Public Class sg_cube
             le_titre_grille = ""
 
             Me.Controls.Remove(Me.sg_pivot)
+            Me.sg_pivot.Dispose()
             Me.sg_pivot = Nothing
             Me.sg_pivot = New ContourGrid
             Dim micube As MicroCube

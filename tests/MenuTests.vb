@@ -255,6 +255,37 @@ Public Class MenuTests
     End Sub
 
     <Fact>
+    Public Sub FailedExportOrLoad_ShowsTheError_KeepsTheGrid_EndsTheWait()
+        Dim c = Open()
+        Try
+            Dim before = Joined(c), grid = c.sg_pivot
+            Dim bad = Path.Combine(dir, "bad.cube")
+            File.WriteAllText(bad, "pas un cube")
+            Dim helper = GetType(sg_cube).GetField("thread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            ' An export that cannot write its file, a cube and a layout that cannot be read.
+            For Each attempt In {(c.ExportHTMLToolStripMenuItem, "/proc/x.html"), (c.FormatEtDonnéesToolStripMenuItem, bad), (c.FormatSeulementToolStripMenuItem, bad)}
+                Dim shown = False
+                Answer(Sub(f)
+                           TypeFileName(attempt.Item2)(f)
+                           Answer(Sub(m)
+                                      shown = True
+                                      PressButton("OK")(m)
+                                  End Sub)
+                       End Sub)
+                attempt.Item1.PerformClick()
+                Assert.True(shown)
+                Assert.False(CType(helper.GetValue(c), Threading.Thread).IsAlive)
+                Assert.Same(Cursors.Default, Cursor.Current)
+                Assert.Same(grid, c.sg_pivot)
+                Assert.Same(c, grid.Parent)
+                Assert.Equal(before, Joined(c))
+            Next
+        Finally
+            Close(c)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CancelledDialogs_DoNothing()
         Dim c = Open()
         Try
