@@ -28,21 +28,21 @@ Partial Class graphique
         Dim StackedBarView2 As DevExpress.XtraCharts.LineSeriesView = New DevExpress.XtraCharts.LineSeriesView()
         Dim LineView10 As DevExpress.XtraCharts.LineSeriesView = New DevExpress.XtraCharts.LineSeriesView()
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
-        Me.TypeDeGraphiqueToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ImprExportToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ImpressionToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Camembert2DToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ExportToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.HtmlToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ExcelToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.PdfToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ImageToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.LookToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.TypeToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.LignesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Barres2dToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Barres3dToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.Camembert2DToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.AiresToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.Camembert2DToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Camembert3dToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.VisuEnToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
-        Me.LookToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem()
+        Me.LookToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.CameleonToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.BroullardToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.DéfautToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -62,19 +62,19 @@ Partial Class graphique
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.TypeDeGraphiqueToolStripMenuItem, Me.LookToolStripMenuItem, Me.LookToolStripMenuItem1})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ImprExportToolStripMenuItem, Me.TypeToolStripMenuItem, Me.LookToolStripMenuItem})
         Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.Size = New System.Drawing.Size(917, 24)
         Me.MenuStrip1.TabIndex = 2
         Me.MenuStrip1.Text = "MenuStrip1"
         '
-        'TypeDeGraphiqueToolStripMenuItem
+        'ImprExportToolStripMenuItem
         '
-        Me.TypeDeGraphiqueToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ImpressionToolStripMenuItem, Me.Camembert2DToolStripMenuItem})
-        Me.TypeDeGraphiqueToolStripMenuItem.Name = "TypeDeGraphiqueToolStripMenuItem"
-        Me.TypeDeGraphiqueToolStripMenuItem.Size = New System.Drawing.Size(87, 20)
-        Me.TypeDeGraphiqueToolStripMenuItem.Text = "Impr. / Export"
+        Me.ImprExportToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ImpressionToolStripMenuItem, Me.ExportToolStripMenuItem})
+        Me.ImprExportToolStripMenuItem.Name = "ImprExportToolStripMenuItem"
+        Me.ImprExportToolStripMenuItem.Size = New System.Drawing.Size(87, 20)
+        Me.ImprExportToolStripMenuItem.Text = "Impr. / Export"
         '
         'ImpressionToolStripMenuItem
         '
@@ -82,12 +82,12 @@ Partial Class graphique
         Me.ImpressionToolStripMenuItem.Size = New System.Drawing.Size(126, 22)
         Me.ImpressionToolStripMenuItem.Text = "Impression"
         '
-        'Camembert2DToolStripMenuItem
+        'ExportToolStripMenuItem
         '
-        Me.Camembert2DToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.HtmlToolStripMenuItem, Me.ExcelToolStripMenuItem, Me.PdfToolStripMenuItem, Me.ImageToolStripMenuItem})
-        Me.Camembert2DToolStripMenuItem.Name = "Camembert2DToolStripMenuItem"
-        Me.Camembert2DToolStripMenuItem.Size = New System.Drawing.Size(126, 22)
-        Me.Camembert2DToolStripMenuItem.Text = "Export"
+        Me.ExportToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.HtmlToolStripMenuItem, Me.ExcelToolStripMenuItem, Me.PdfToolStripMenuItem, Me.ImageToolStripMenuItem})
+        Me.ExportToolStripMenuItem.Name = "ExportToolStripMenuItem"
+        Me.ExportToolStripMenuItem.Size = New System.Drawing.Size(126, 22)
+        Me.ExportToolStripMenuItem.Text = "Export"
         '
         'HtmlToolStripMenuItem
         '
@@ -113,12 +113,12 @@ Partial Class graphique
         Me.ImageToolStripMenuItem.Size = New System.Drawing.Size(104, 22)
         Me.ImageToolStripMenuItem.Text = "Image"
         '
-        'LookToolStripMenuItem
+        'TypeToolStripMenuItem
         '
-        Me.LookToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.LignesToolStripMenuItem, Me.Barres2dToolStripMenuItem, Me.Barres3dToolStripMenuItem, Me.Camembert2DToolStripMenuItem1, Me.Camembert3dToolStripMenuItem, Me.VisuEnToolStripMenuItem})
-        Me.LookToolStripMenuItem.Name = "LookToolStripMenuItem"
-        Me.LookToolStripMenuItem.Size = New System.Drawing.Size(43, 20)
-        Me.LookToolStripMenuItem.Text = "Type"
+        Me.TypeToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.LignesToolStripMenuItem, Me.Barres2dToolStripMenuItem, Me.AiresToolStripMenuItem, Me.Camembert2DToolStripMenuItem, Me.Camembert3dToolStripMenuItem, Me.VisuEnToolStripMenuItem})
+        Me.TypeToolStripMenuItem.Name = "TypeToolStripMenuItem"
+        Me.TypeToolStripMenuItem.Size = New System.Drawing.Size(43, 20)
+        Me.TypeToolStripMenuItem.Text = "Type"
         '
         'LignesToolStripMenuItem
         '
@@ -132,17 +132,17 @@ Partial Class graphique
         Me.Barres2dToolStripMenuItem.Size = New System.Drawing.Size(152, 22)
         Me.Barres2dToolStripMenuItem.Text = "Barres 2d"
         '
-        'Barres3dToolStripMenuItem
+        'AiresToolStripMenuItem
         '
-        Me.Barres3dToolStripMenuItem.Name = "Barres3dToolStripMenuItem"
-        Me.Barres3dToolStripMenuItem.Size = New System.Drawing.Size(152, 22)
-        Me.Barres3dToolStripMenuItem.Text = "Aires"
+        Me.AiresToolStripMenuItem.Name = "AiresToolStripMenuItem"
+        Me.AiresToolStripMenuItem.Size = New System.Drawing.Size(152, 22)
+        Me.AiresToolStripMenuItem.Text = "Aires"
         '
-        'Camembert2DToolStripMenuItem1
+        'Camembert2DToolStripMenuItem
         '
-        Me.Camembert2DToolStripMenuItem1.Name = "Camembert2DToolStripMenuItem1"
-        Me.Camembert2DToolStripMenuItem1.Size = New System.Drawing.Size(152, 22)
-        Me.Camembert2DToolStripMenuItem1.Text = "Camembert 2D"
+        Me.Camembert2DToolStripMenuItem.Name = "Camembert2DToolStripMenuItem"
+        Me.Camembert2DToolStripMenuItem.Size = New System.Drawing.Size(152, 22)
+        Me.Camembert2DToolStripMenuItem.Text = "Camembert 2D"
         '
         'Camembert3dToolStripMenuItem
         '
@@ -157,12 +157,12 @@ Partial Class graphique
         Me.VisuEnToolStripMenuItem.Text = "Visu en %"
         Me.VisuEnToolStripMenuItem.Visible = False
         '
-        'LookToolStripMenuItem1
+        'LookToolStripMenuItem
         '
-        Me.LookToolStripMenuItem1.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.CameleonToolStripMenuItem, Me.BroullardToolStripMenuItem, Me.DéfautToolStripMenuItem, Me.NordiqueToolStripMenuItem, Me.PastelToolStripMenuItem, Me.TerreCuiteToolStripMenuItem, Me.ArbresToolStripMenuItem})
-        Me.LookToolStripMenuItem1.Name = "LookToolStripMenuItem1"
-        Me.LookToolStripMenuItem1.Size = New System.Drawing.Size(41, 20)
-        Me.LookToolStripMenuItem1.Text = "Look"
+        Me.LookToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.CameleonToolStripMenuItem, Me.BroullardToolStripMenuItem, Me.DéfautToolStripMenuItem, Me.NordiqueToolStripMenuItem, Me.PastelToolStripMenuItem, Me.TerreCuiteToolStripMenuItem, Me.ArbresToolStripMenuItem})
+        Me.LookToolStripMenuItem.Name = "LookToolStripMenuItem"
+        Me.LookToolStripMenuItem.Size = New System.Drawing.Size(41, 20)
+        Me.LookToolStripMenuItem.Text = "Look"
         '
         'CameleonToolStripMenuItem
         '
@@ -248,22 +248,22 @@ Partial Class graphique
     End Sub
     Friend WithEvents Series1 As DevExpress.XtraCharts.Series = New DevExpress.XtraCharts.Series
     Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
-    Friend WithEvents TypeDeGraphiqueToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImprExportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ImpressionToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Camembert2DToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents LookToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TypeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents HtmlToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ExcelToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents PdfToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ImageToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents LignesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Barres2dToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Barres3dToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents Camembert2DToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AiresToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Camembert2DToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Camembert3dToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents VisuEnToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ChartControl1 As DevExpress.XtraCharts.ChartControl
-    Friend WithEvents LookToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LookToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CameleonToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents BroullardToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents DéfautToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

@@ -799,7 +799,7 @@ Public Class graphique
 #Region "Print_Export"
 
     ' Print the chart.
-    Private Sub Line3DToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImpressionToolStripMenuItem.Click
+    Private Sub ImpressionToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImpressionToolStripMenuItem.Click
         ' PrintSizeMode.None prints the chart at its on-screen size, with no stretching or
         ' zooming.
         Chartcontrol1.ShowPrintPreview(PrintSizeMode.None)
@@ -935,16 +935,14 @@ Public Class graphique
     End Sub
 #End Region
 
-    Private Sub Barres3dToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Barres3dToolStripMenuItem.Click
-        ' This item is labelled "Aires" in the menu, so it selects the area chart whatever its
-        ' name says.
+    Private Sub AiresToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AiresToolStripMenuItem.Click
         mon_type = "area"
         VisuEnToolStripMenuItem.Visible = False
 
         Call charge_graphique()
     End Sub
 
-    Private Sub Camembert2DToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Camembert2DToolStripMenuItem1.Click
+    Private Sub Camembert2DToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Camembert2DToolStripMenuItem.Click
         mon_type = "cam2d"
         VisuEnToolStripMenuItem.Visible = True
         Call charge_graphique()

@@ -33,9 +33,9 @@ Partial Class sg_cube
     Friend WithEvents sg_pivot As ContourComponents.OLAP.ContourGrid
     Friend WithEvents ContourPDFReport1 As ContourComponents.OLAP.ContourPDFReport
     Friend WithEvents exportpdf As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents AjoutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents DonnéesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents TreeviewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TreeViewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VerticalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HorizontalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents OutilsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SuppressionFiltresToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents CréationFormuleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

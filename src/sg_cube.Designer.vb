@@ -12,7 +12,7 @@ Partial Class sg_cube
         Me.ExportHTMLToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ExportMSExcelToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.exportpdf = New System.Windows.Forms.ToolStripMenuItem
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem
+        Me.ExportCSVGlobalToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ExportTXTToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator
         Me.ImpressionToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
@@ -22,9 +22,9 @@ Partial Class sg_cube
         Me.LectureToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.FormatEtDonnéesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.FormatSeulementToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.AjoutToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.DonnéesToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
-        Me.TreeviewToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.TreeViewToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.VerticalToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
+        Me.HorizontalToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.OutilsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.SuppressionFiltresToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.CréationFormuleToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
@@ -94,7 +94,7 @@ Partial Class sg_cube
         Me.Sup_filtre = New System.Windows.Forms.TextBox
         Me.liste_dims_filtre = New System.Windows.Forms.ComboBox
         Me.Label12 = New System.Windows.Forms.Label
-        Me.ToolStripMenuItem2 = New System.Windows.Forms.ToolStripMenuItem
+        Me.ExportCSVToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.MenuStrip1.SuspendLayout()
         Me.menucube.SuspendLayout()
         CType(Me.ContourCube1, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -115,7 +115,7 @@ Partial Class sg_cube
         '
         'MenuStrip1
         '
-        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ImprexportToolStripMenuItem, Me.SauvegardeToolStripMenuItem, Me.LectureToolStripMenuItem, Me.AjoutToolStripMenuItem, Me.OutilsToolStripMenuItem})
+        Me.MenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ImprexportToolStripMenuItem, Me.SauvegardeToolStripMenuItem, Me.LectureToolStripMenuItem, Me.TreeViewToolStripMenuItem, Me.OutilsToolStripMenuItem})
         Me.MenuStrip1.Location = New System.Drawing.Point(0, 0)
         Me.MenuStrip1.Name = "MenuStrip1"
         Me.MenuStrip1.Size = New System.Drawing.Size(820, 24)
@@ -124,7 +124,7 @@ Partial Class sg_cube
         '
         'ImprexportToolStripMenuItem
         '
-        Me.ImprexportToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ExportHTMLToolStripMenuItem, Me.ExportMSExcelToolStripMenuItem, Me.exportpdf, Me.ToolStripMenuItem2, Me.ToolStripMenuItem1, Me.ExportTXTToolStripMenuItem, Me.ToolStripSeparator1, Me.ImpressionToolStripMenuItem})
+        Me.ImprexportToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ExportHTMLToolStripMenuItem, Me.ExportMSExcelToolStripMenuItem, Me.exportpdf, Me.ExportCSVToolStripMenuItem, Me.ExportCSVGlobalToolStripMenuItem, Me.ExportTXTToolStripMenuItem, Me.ToolStripSeparator1, Me.ImpressionToolStripMenuItem})
         Me.ImprexportToolStripMenuItem.Name = "ImprexportToolStripMenuItem"
         Me.ImprexportToolStripMenuItem.Size = New System.Drawing.Size(77, 20)
         Me.ImprexportToolStripMenuItem.Text = "Impr/export"
@@ -147,11 +147,11 @@ Partial Class sg_cube
         Me.exportpdf.Size = New System.Drawing.Size(168, 22)
         Me.exportpdf.Text = "Export PDF"
         '
-        'ToolStripMenuItem1
+        'ExportCSVGlobalToolStripMenuItem
         '
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(168, 22)
-        Me.ToolStripMenuItem1.Text = "Export CSV (Global)"
+        Me.ExportCSVGlobalToolStripMenuItem.Name = "ExportCSVGlobalToolStripMenuItem"
+        Me.ExportCSVGlobalToolStripMenuItem.Size = New System.Drawing.Size(168, 22)
+        Me.ExportCSVGlobalToolStripMenuItem.Text = "Export CSV (Global)"
         '
         'ExportTXTToolStripMenuItem
         '
@@ -208,28 +208,28 @@ Partial Class sg_cube
         Me.FormatSeulementToolStripMenuItem.Size = New System.Drawing.Size(193, 22)
         Me.FormatSeulementToolStripMenuItem.Text = "Présentation seulement"
         '
-        'AjoutToolStripMenuItem
+        'TreeViewToolStripMenuItem
         '
-        Me.AjoutToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.DonnéesToolStripMenuItem, Me.TreeviewToolStripMenuItem})
-        Me.AjoutToolStripMenuItem.Name = "AjoutToolStripMenuItem"
-        Me.AjoutToolStripMenuItem.Size = New System.Drawing.Size(66, 20)
-        Me.AjoutToolStripMenuItem.Text = "Tree view"
+        Me.TreeViewToolStripMenuItem.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.VerticalToolStripMenuItem, Me.HorizontalToolStripMenuItem})
+        Me.TreeViewToolStripMenuItem.Name = "TreeViewToolStripMenuItem"
+        Me.TreeViewToolStripMenuItem.Size = New System.Drawing.Size(66, 20)
+        Me.TreeViewToolStripMenuItem.Text = "Tree view"
         '
-        'DonnéesToolStripMenuItem
+        'VerticalToolStripMenuItem
         '
-        Me.DonnéesToolStripMenuItem.Checked = True
-        Me.DonnéesToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked
-        Me.DonnéesToolStripMenuItem.Name = "DonnéesToolStripMenuItem"
-        Me.DonnéesToolStripMenuItem.Size = New System.Drawing.Size(122, 22)
-        Me.DonnéesToolStripMenuItem.Text = "Vertical"
+        Me.VerticalToolStripMenuItem.Checked = True
+        Me.VerticalToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.VerticalToolStripMenuItem.Name = "VerticalToolStripMenuItem"
+        Me.VerticalToolStripMenuItem.Size = New System.Drawing.Size(122, 22)
+        Me.VerticalToolStripMenuItem.Text = "Vertical"
         '
-        'TreeviewToolStripMenuItem
+        'HorizontalToolStripMenuItem
         '
-        Me.TreeviewToolStripMenuItem.Checked = True
-        Me.TreeviewToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked
-        Me.TreeviewToolStripMenuItem.Name = "TreeviewToolStripMenuItem"
-        Me.TreeviewToolStripMenuItem.Size = New System.Drawing.Size(122, 22)
-        Me.TreeviewToolStripMenuItem.Text = "Horizontal"
+        Me.HorizontalToolStripMenuItem.Checked = True
+        Me.HorizontalToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.HorizontalToolStripMenuItem.Name = "HorizontalToolStripMenuItem"
+        Me.HorizontalToolStripMenuItem.Size = New System.Drawing.Size(122, 22)
+        Me.HorizontalToolStripMenuItem.Text = "Horizontal"
         '
         'OutilsToolStripMenuItem
         '
@@ -839,11 +839,11 @@ Partial Class sg_cube
         Me.Label12.TabIndex = 1
         Me.Label12.Text = "Filtres avancés"
         '
-        'ToolStripMenuItem2
+        'ExportCSVToolStripMenuItem
         '
-        Me.ToolStripMenuItem2.Name = "ToolStripMenuItem2"
-        Me.ToolStripMenuItem2.Size = New System.Drawing.Size(168, 22)
-        Me.ToolStripMenuItem2.Text = "Export CSV "
+        Me.ExportCSVToolStripMenuItem.Name = "ExportCSVToolStripMenuItem"
+        Me.ExportCSVToolStripMenuItem.Size = New System.Drawing.Size(168, 22)
+        Me.ExportCSVToolStripMenuItem.Text = "Export CSV "
         '
         'sg_cube
         '

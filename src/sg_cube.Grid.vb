@@ -301,7 +301,7 @@ Partial Class sg_cube
     Private Sub ExportPDFToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ExportTo("PDF Document", "PDF Documents|*.pdf", "PDF")
     End Sub
-    Private Sub ExportMSWORDToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportMSExcelToolStripMenuItem.Click
+    Private Sub ExportMSExcelToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportMSExcelToolStripMenuItem.Click
         ExportTo("Microsoft Excel Document", "Microsoft Excel|*.xls", "XLS")
     End Sub
     Private Sub ExportTXTToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportTXTToolStripMenuItem.Click

@@ -42,10 +42,10 @@ Partial Public Class sg_cube
         ' Locking the menus comes before the "lecture" exit so it applies in every mode.
         If UCase(p_frooze) = "O" Then
             OutilsToolStripMenuItem.Enabled = False
-            DonnéesToolStripMenuItem.Enabled = False
+            VerticalToolStripMenuItem.Enabled = False
             SauvegardeToolStripMenuItem.Enabled = False
             LectureToolStripMenuItem.Enabled = False
-            AjoutToolStripMenuItem.Enabled = False
+            TreeViewToolStripMenuItem.Enabled = False
         End If
 
         If UCase(p_demi_frooze) = "O" Then
@@ -55,8 +55,8 @@ Partial Public Class sg_cube
             FiltresAvancésToolStripMenuItem.Visible = False
         End If
 
-        Me.DonnéesToolStripMenuItem.Checked = False
-        Me.TreeviewToolStripMenuItem.Checked = False
+        Me.VerticalToolStripMenuItem.Checked = False
+        Me.HorizontalToolStripMenuItem.Checked = False
         ' "lecture" stops here, after the menus are locked but before any cube, grid or layout is
         ' built, so the grid freeze and filter at the end never run in that mode.
         If la_methode = "lecture" Then Exit Sub

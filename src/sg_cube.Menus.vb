@@ -130,37 +130,37 @@ Partial Public Class sg_cube
 
     End Sub
 
-    Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles exportpdf.Click
+    Private Sub exportpdf_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles exportpdf.Click
         ExportTo("PDF Document", "PDF Documents|*.pdf", "PDF")
     End Sub
 
-    Private Sub DonnéesToolStripMenuItem_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DonnéesToolStripMenuItem.CheckStateChanged
+    Private Sub VerticalToolStripMenuItem_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles VerticalToolStripMenuItem.CheckStateChanged
 
     End Sub
 
     ''' <summary>
     ''' The check mark mirrors the vertical axis tree mode, so each click flips both together.
     ''' </summary>
-    Private Sub DonnéesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DonnéesToolStripMenuItem.Click
-        If DonnéesToolStripMenuItem.Checked = True Then
+    Private Sub VerticalToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VerticalToolStripMenuItem.Click
+        If VerticalToolStripMenuItem.Checked = True Then
             sg_pivot.View.VerticalAxis.TreeMode = False
-            DonnéesToolStripMenuItem.Checked = False
+            VerticalToolStripMenuItem.Checked = False
         Else
             sg_pivot.View.VerticalAxis.TreeMode = True
-            DonnéesToolStripMenuItem.Checked = True
+            VerticalToolStripMenuItem.Checked = True
         End If
     End Sub
 
     ''' <summary>
     ''' The check mark mirrors the horizontal axis tree mode, so each click flips both together.
     ''' </summary>
-    Private Sub TreeviewToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TreeviewToolStripMenuItem.Click
-        If TreeviewToolStripMenuItem.Checked = True Then
+    Private Sub HorizontalToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HorizontalToolStripMenuItem.Click
+        If HorizontalToolStripMenuItem.Checked = True Then
             sg_pivot.View.HorizontalAxis.TreeMode = False
-            TreeviewToolStripMenuItem.Checked = False
+            HorizontalToolStripMenuItem.Checked = False
         Else
             sg_pivot.View.HorizontalAxis.TreeMode = True
-            TreeviewToolStripMenuItem.Checked = True
+            HorizontalToolStripMenuItem.Checked = True
         End If
 
     End Sub
@@ -197,7 +197,7 @@ Partial Public Class sg_cube
     ''' Any fact already named like the new one is removed from the cube and from the view, so
     ''' saving under an existing name replaces it instead of adding a duplicate.
     ''' </summary>
-    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bok.Click
+    Private Sub Bok_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bok.Click
         Try
             Dim i As Short
             For i = ContourCube1.Facts.Count - 1 To 0 Step -1
@@ -223,7 +223,7 @@ Partial Public Class sg_cube
         End Try
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bcancel.Click
+    Private Sub Bcancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bcancel.Click
         formules.Visible = False
     End Sub
 
@@ -299,7 +299,7 @@ Partial Public Class sg_cube
 
     End Sub
 
-    Private Sub Panel1_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pfiltre.Paint
+    Private Sub pfiltre_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pfiltre.Paint
 
     End Sub
 
@@ -527,11 +527,11 @@ Partial Public Class sg_cube
         mongraph.Show()
     End Sub
 
-    Private Sub ToolStripMenuItem1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
+    Private Sub ExportCSVGlobalToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportCSVGlobalToolStripMenuItem.Click
         ExportTo("CSV Document", "CSV Documents|*.csv", "CSV")
     End Sub
 
-    Private Sub ToolStripMenuItem2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem2.Click
+    Private Sub ExportCSVToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportCSVToolStripMenuItem.Click
         ExportTo("CSV Document", "CSV Documents|*.csv", "CSVM")
     End Sub
 End Class

@@ -79,8 +79,8 @@ Public Class ChartTests
         WithChart(Sub(c, g)
                       Dim ch = g.ChartControl1
                       Dim before = Drawn(g)
-                      Dim menu = {(g.Barres2dToolStripMenuItem, ViewType.Bar), (g.Barres3dToolStripMenuItem, ViewType.Area),
-                                  (g.LignesToolStripMenuItem, ViewType.Line), (g.Camembert2DToolStripMenuItem1, ViewType.Pie),
+                      Dim menu = {(g.Barres2dToolStripMenuItem, ViewType.Bar), (g.AiresToolStripMenuItem, ViewType.Area),
+                                  (g.LignesToolStripMenuItem, ViewType.Line), (g.Camembert2DToolStripMenuItem, ViewType.Pie),
                                   (g.Camembert3dToolStripMenuItem, ViewType.Pie3D)}
                       For Each m In menu
                           m.Item1.PerformClick()

@@ -111,7 +111,7 @@ Public Class MenuTests
         Dim c = Open()
         Try
             Assert.Equal({"Région;Produit;CA;Qté", "Est;A;;", "Est;B;100.00;6.00", "Nord;A;10.00;1.00", "Nord;B;20.00;2.00", "Sud;A;6.00;8.00", "Sud;B;7.00;4.00"},
-                         File.ReadAllLines(Export(c, c.ToolStripMenuItem2, "liste.csv")))
+                         File.ReadAllLines(Export(c, c.ExportCSVToolStripMenuItem, "liste.csv")))
         Finally
             Close(c)
         End Try
@@ -121,7 +121,7 @@ Public Class MenuTests
     Public Sub ExportCsvGlobal_WritesTheCurrentView()
         Dim c = Open()
         Try
-            Assert.Equal(Joined(c), File.ReadAllLines(Export(c, c.ToolStripMenuItem1, "vue.csv")))
+            Assert.Equal(Joined(c), File.ReadAllLines(Export(c, c.ExportCSVGlobalToolStripMenuItem, "vue.csv")))
         Finally
             Close(c)
         End Try
@@ -234,7 +234,7 @@ Public Class MenuTests
             Dim v = c.sg_pivot.View
             ' Header rows (Annee, Mois, captions) and columns (region, produit, date); a tree has one.
             Dim shape = Function() New Integer() {Grid(c).Count - v.VerticalAxis.Sections.Count, Grid(c)(0).Length - v.HorizontalAxis.Sections.Count}
-            Dim items = {c.DonnéesToolStripMenuItem, c.TreeviewToolStripMenuItem}
+            Dim items = {c.VerticalToolStripMenuItem, c.HorizontalToolStripMenuItem}
             Dim axes = {v.VerticalAxis, v.HorizontalAxis}
             Dim trees = {New Integer() {3, 1}, New Integer() {2, 3}}
             For i = 0 To 1

@@ -144,7 +144,7 @@ Public Class SettingsTests
     Public Sub Frooze_LocksMenusAndGrid_DemiFroozeHidesItems()
         Dim c = Charge("les_mesures=ca", "p_frooze=o")
         Try
-            Assert.All({c.OutilsToolStripMenuItem, c.AjoutToolStripMenuItem, c.SauvegardeToolStripMenuItem, c.LectureToolStripMenuItem}, Sub(m) Assert.False(m.Enabled))
+            Assert.All({c.OutilsToolStripMenuItem, c.TreeViewToolStripMenuItem, c.SauvegardeToolStripMenuItem, c.LectureToolStripMenuItem}, Sub(m) Assert.False(m.Enabled))
             Dim g = c.sg_pivot
             Assert.False(g.AllowPivot OrElse g.AllowDimOutside OrElse g.AllowDrop OrElse g.FactsList.AllowFilter OrElse g.DimFilter.AllowFilter)
             Assert.True(c.ImprexportToolStripMenuItem.Enabled AndAlso c.FiltresAvancésToolStripMenuItem.Available)
