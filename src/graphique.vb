@@ -39,13 +39,13 @@ Public Class graphique
             MultiplyDimensionsChart_Section(Me.le_cube.sg_pivot)
 
         Else
-            If CType(Me.le_cube.sg_pivot.View, ContourComponents.OLAP.ContourView).VerticalAxis.Dims.Count > 0 And CType(Me.le_cube.sg_pivot.View, ContourComponents.OLAP.ContourView).HorizontalAxis.Dims.Count > 0 Then
+            If Me.le_cube.sg_pivot.View.VerticalAxis.Dims.Count > 0 And Me.le_cube.sg_pivot.View.HorizontalAxis.Dims.Count > 0 Then
 
                 multiplydimensionschart_cell(Me.le_cube.sg_pivot)
 
-            ElseIf CType(Me.le_cube.sg_pivot.View, ContourComponents.OLAP.ContourView).VerticalAxis.Dims.Count = 0 And CType(Me.le_cube.sg_pivot.View, ContourComponents.OLAP.ContourView).HorizontalAxis.Dims.Count > 0 Then
+            ElseIf Me.le_cube.sg_pivot.View.VerticalAxis.Dims.Count = 0 And Me.le_cube.sg_pivot.View.HorizontalAxis.Dims.Count > 0 Then
                 ColumnsChart_Cell(Me.le_cube.sg_pivot)
-            ElseIf CType(Me.le_cube.sg_pivot.View, ContourComponents.OLAP.ContourView).VerticalAxis.Dims.Count > 0 And CType(Me.le_cube.sg_pivot.View, ContourComponents.OLAP.ContourView).HorizontalAxis.Dims.Count = 0 Then
+            ElseIf Me.le_cube.sg_pivot.View.VerticalAxis.Dims.Count > 0 And Me.le_cube.sg_pivot.View.HorizontalAxis.Dims.Count = 0 Then
                 RowsChart_Cell(Me.le_cube.sg_pivot)
             End If
         End If
@@ -98,21 +98,21 @@ Public Class graphique
                     ' supplies the series name and shows whether the row is a total.
                     cell_index = mavue.Cell(0, lerow)
 
-                    If Not CType(cell_index, ContourComponents.OLAP.ViewCell).CellType = ContourComponents.OLAP.CellType.RowTotal And Not CType(cell_index, ContourComponents.OLAP.ViewCell).CellType = ContourComponents.OLAP.CellType.GrandTotal Then
+                    If Not cell_index.CellType = ContourComponents.OLAP.CellType.RowTotal And Not cell_index.CellType = ContourComponents.OLAP.CellType.GrandTotal Then
 
                         If mon_type = "" Or mon_type = "ligne" Then
                             ' The series name is the row's value for the first vertical dimension.
-                            Serie1Vis = New DevExpress.XtraCharts.Series(CType(CType(cell_index, ContourComponents.OLAP.ViewCell), ContourComponents.OLAP.ViewCell).Datapoint.GetDimValue(CType(Dimension1, ContourField).Name).ToString, ViewType.Line)
+                            Serie1Vis = New DevExpress.XtraCharts.Series(cell_index.Datapoint.GetDimValue(Dimension1.Name).ToString, ViewType.Line)
                         End If
-                        If mon_type = "barre2d" Then Serie1Vis = New DevExpress.XtraCharts.Series(CType(CType(cell_index, ContourComponents.OLAP.ViewCell), ContourComponents.OLAP.ViewCell).Datapoint.GetDimValue(CType(Dimension1, ContourField).Name).ToString, ViewType.Bar)
+                        If mon_type = "barre2d" Then Serie1Vis = New DevExpress.XtraCharts.Series(cell_index.Datapoint.GetDimValue(Dimension1.Name).ToString, ViewType.Bar)
                         If mon_type = "cam3d" Then
-                            Serie1Vis = New DevExpress.XtraCharts.Series(CType(CType(cell_index, ContourComponents.OLAP.ViewCell), ContourComponents.OLAP.ViewCell).Datapoint.GetDimValue(CType(Dimension1, ContourField).Name).ToString, ViewType.Pie3D)
+                            Serie1Vis = New DevExpress.XtraCharts.Series(cell_index.Datapoint.GetDimValue(Dimension1.Name).ToString, ViewType.Pie3D)
                             Chartcontrol1.RuntimeSelection = True
                             Chartcontrol1.RuntimeRotation = True
                         End If
-                        If mon_type = "area" Then Serie1Vis = New DevExpress.XtraCharts.Series(CType(CType(cell_index, ContourComponents.OLAP.ViewCell), ContourComponents.OLAP.ViewCell).Datapoint.GetDimValue(CType(Dimension1, ContourField).Name).ToString, ViewType.Area)
+                        If mon_type = "area" Then Serie1Vis = New DevExpress.XtraCharts.Series(cell_index.Datapoint.GetDimValue(Dimension1.Name).ToString, ViewType.Area)
                         If mon_type = "cam2d" Then
-                            Serie1Vis = New DevExpress.XtraCharts.Series(CType(CType(cell_index, ContourComponents.OLAP.ViewCell), ContourComponents.OLAP.ViewCell).Datapoint.GetDimValue(CType(Dimension1, ContourField).Name).ToString, ViewType.Pie)
+                            Serie1Vis = New DevExpress.XtraCharts.Series(cell_index.Datapoint.GetDimValue(Dimension1.Name).ToString, ViewType.Pie)
                             Chartcontrol1.RuntimeSelection = True
                             Chartcontrol1.RuntimeRotation = True
                         End If
@@ -135,13 +135,13 @@ Public Class graphique
                         lescol = 0
 
                         For lescol = 0 To axe_colonnes.Length - 1
-                            If Not CType(cell_index, ContourComponents.OLAP.ViewCell).CellType = ContourComponents.OLAP.CellType.RowTotal And Not CType(cell_index, ContourComponents.OLAP.ViewCell).CellType = ContourComponents.OLAP.CellType.GrandTotal Then
+                            If Not cell_index.CellType = ContourComponents.OLAP.CellType.RowTotal And Not cell_index.CellType = ContourComponents.OLAP.CellType.GrandTotal Then
 
                                 ' The point argument is this column's value for the first
                                 ' horizontal dimension.
                                 cell_index = mavue.Cell(lescol, lerow)
                                 Dim mon_txt3 As String = ""
-                                mon_txt3 = cell_index.Datapoint.GetDimValue(CType(axe_colonnes.Dims(0), ContourField).Name).ToString
+                                mon_txt3 = cell_index.Datapoint.GetDimValue(axe_colonnes.Dims(0).Name).ToString
                                 monresult2 = cell_index.GetValue(mesFacts)
 
                                 ' Invalid results are plotted as 0, so each series still gets one
@@ -171,9 +171,9 @@ Public Class graphique
                 ' another caption.
                 If Chartcontrol1.Titles.Count < 2 Then
                     mon_titre = New ChartTitle
-                    mon_titre.Text = CType(le_cube.sg_pivot.View.Facts(CType(mesFacts, ContourField).Name), ContourComponents.OLAP.CubeField).Caption
+                    mon_titre.Text = le_cube.sg_pivot.View.Facts(mesFacts.Name).Caption
 
-                    mon_titre.Font = CType(Me.le_cube.sg_pivot.TitleSettings, ContourComponents.OLAP.GridElementStyle).Font
+                    mon_titre.Font = Me.le_cube.sg_pivot.TitleSettings.Font
                     Chartcontrol1.Titles.Add(mon_titre)
                 End If
             Else
@@ -185,12 +185,12 @@ Public Class graphique
 
                 ' Captions are read from the live pivot view, not the clone. The fact is looked up
                 ' there by name.
-                int_diagram.AxisX.Title.Text = CType(CType(le_cube.sg_pivot.View, ContourComponents.OLAP.ContourView).HorizontalAxis.Dims(0), ContourComponents.OLAP.CubeField).Caption
+                int_diagram.AxisX.Title.Text = le_cube.sg_pivot.View.HorizontalAxis.Dims(0).Caption
                 int_diagram.AxisX.Title.Visible = True
                 int_diagram.AxisY.Label.Font = New Font(int_diagram.AxisY.Label.Font, System.Drawing.FontStyle.Bold)
 
 
-                int_diagram.AxisY.Title.Text = CType(le_cube.sg_pivot.View.Facts(CType(mesFacts, ContourField).Name), ContourComponents.OLAP.CubeField).Caption
+                int_diagram.AxisY.Title.Text = le_cube.sg_pivot.View.Facts(mesFacts.Name).Caption
 
                 int_diagram.AxisY.Title.Visible = True
                 int_diagram.AxisX.Label.Font = New Font(int_diagram.AxisX.Label.Font, System.Drawing.FontStyle.Bold)
@@ -212,7 +212,7 @@ Public Class graphique
         mon_titre = New ChartTitle
 
         mon_titre.Text = Me.le_cube.sg_pivot.TitleSettings.Text
-        mon_titre.Font = CType(Me.le_cube.sg_pivot.TitleSettings, ContourComponents.OLAP.GridElementStyle).Font
+        mon_titre.Font = Me.le_cube.sg_pivot.TitleSettings.Font
 
 
         If Chartcontrol1.Titles.Count > 0 Then
@@ -235,7 +235,7 @@ Public Class graphique
         For Each fld In la_view.VisibleFacts
             ' The True argument marks each copied fact as visible, so VisibleFacts(0) on the clone
             ' is the source's first visible fact.
-            full_view.Facts.Add(New ViewFact(CType(fld, ContourField).Name, True))
+            full_view.Facts.Add(New ViewFact(fld.Name, True))
         Next fld
 
         ' The following collapses all levels and the final aggregation dimensions
@@ -367,7 +367,7 @@ Public Class graphique
         Dim Dimension1 As ViewDim
         Dim Facts1 As ViewFact
         Dim Rows As DevExpress.XtraCharts.Series
-        Dim Element1 As [Double]()
+        Dim Element1 As Double()
         Dim lesRows2 As Long
         Dim myrow As Integer
         Dim mon_axis As ViewAxis
@@ -425,9 +425,9 @@ Public Class graphique
                     ' Date and date-time values are shown as short dates. Any other type uses its
                     ' ToString text.
                     If Dimension1.FieldType = CubeFieldType.Date Or Dimension1.FieldType = CubeFieldType.DateAndTime Then
-                        mon_txt = cell_index.Datapoint.GetDimValue(CType(Dimension1, ContourField).Name).ToShortDateString
+                        mon_txt = cell_index.Datapoint.GetDimValue(Dimension1.Name).ToShortDateString
                     Else
-                        mon_txt = cell_index.Datapoint.GetDimValue(CType(Dimension1, ContourField).Name).ToString
+                        mon_txt = cell_index.Datapoint.GetDimValue(Dimension1.Name).ToString
                     End If
 
                     Dim monresult2 As CalcResult
@@ -452,9 +452,9 @@ Public Class graphique
             If Chartcontrol1.Titles.Count < 2 Then
                 Dim mon_titre As ChartTitle
                 mon_titre = New ChartTitle
-                mon_titre.Text = CType(Me.le_cube.sg_pivot.View.Facts(CType(Facts1, ContourField).Name), ContourComponents.OLAP.CubeField).Caption
+                mon_titre.Text = Me.le_cube.sg_pivot.View.Facts(Facts1.Name).Caption
 
-                mon_titre.Font = CType(Me.le_cube.sg_pivot.TitleSettings, ContourComponents.OLAP.GridElementStyle).Font
+                mon_titre.Font = Me.le_cube.sg_pivot.TitleSettings.Font
                 Chartcontrol1.Titles.Add(mon_titre)
             End If
         Else
@@ -462,10 +462,10 @@ Public Class graphique
             Dim int_diagram As XYDiagram
             int_diagram = CType(Chartcontrol1.Diagram, XYDiagram)
 
-            int_diagram.AxisX.Title.Text = CType(Dimension1, ContourComponents.OLAP.CubeField).Caption
+            int_diagram.AxisX.Title.Text = Dimension1.Caption
             int_diagram.AxisX.Title.Visible = True
 
-            int_diagram.AxisY.Title.Text = CType(Me.le_cube.sg_pivot.View.Facts(CType(Facts1, ContourField).Name), ContourComponents.OLAP.CubeField).Caption
+            int_diagram.AxisY.Title.Text = Me.le_cube.sg_pivot.View.Facts(Facts1.Name).Caption
             int_diagram.AxisY.Title.Visible = True
 
             int_diagram.AxisX.Label.Angle = 20
@@ -479,7 +479,7 @@ Public Class graphique
     Public Sub ColumnsChart_Cell(ByVal le_grid As Object)
         Dim myview As ContourView
         Dim Dimension1 As ViewDim
-        Dim Element1 As [Double]()
+        Dim Element1 As Double()
         Dim Facts1 As ViewFact
         Dim Rows As DevExpress.XtraCharts.Series
         Dim Value2 As CalcResult
@@ -539,9 +539,9 @@ Public Class graphique
                 If Not cell_index2.CellType = ContourComponents.OLAP.CellType.RowTotal And Not cell_index2.CellType = ContourComponents.OLAP.CellType.GrandTotal Then
 
                     If Dimension1.FieldType = CubeFieldType.Date Or Dimension1.FieldType = CubeFieldType.DateAndTime Then
-                        mon_txt = cell_index2.Datapoint.GetDimValue(CType(Dimension1, ContourField).Name).ToShortDateString
+                        mon_txt = cell_index2.Datapoint.GetDimValue(Dimension1.Name).ToShortDateString
                     Else
-                        mon_txt = cell_index2.Datapoint.GetDimValue(CType(Dimension1, ContourField).Name).ToString
+                        mon_txt = cell_index2.Datapoint.GetDimValue(Dimension1.Name).ToString
                     End If
 
                     Value2 = cell_index2.GetValue(Facts1)
@@ -563,19 +563,19 @@ Public Class graphique
             If Chartcontrol1.Titles.Count < 2 Then
                 Dim mon_titre As ChartTitle
                 mon_titre = New ChartTitle
-                mon_titre.Text = CType(Me.le_cube.sg_pivot.View.Facts(CType(Facts1, ContourField).Name), ContourComponents.OLAP.CubeField).Caption
+                mon_titre.Text = Me.le_cube.sg_pivot.View.Facts(Facts1.Name).Caption
 
-                mon_titre.Font = CType(Me.le_cube.sg_pivot.TitleSettings, ContourComponents.OLAP.GridElementStyle).Font
+                mon_titre.Font = Me.le_cube.sg_pivot.TitleSettings.Font
                 Chartcontrol1.Titles.Add(mon_titre)
             End If
         Else
             Dim int_diagram As XYDiagram
             int_diagram = CType(Chartcontrol1.Diagram, XYDiagram)
 
-            int_diagram.AxisX.Title.Text = CType(Dimension1, ContourComponents.OLAP.CubeField).Caption
+            int_diagram.AxisX.Title.Text = Dimension1.Caption
             int_diagram.AxisX.Title.Visible = True
 
-            int_diagram.AxisY.Title.Text = CType(Me.le_cube.sg_pivot.View.Facts(CType(Facts1, ContourField).Name), ContourComponents.OLAP.CubeField).Caption
+            int_diagram.AxisY.Title.Text = Me.le_cube.sg_pivot.View.Facts(Facts1.Name).Caption
             int_diagram.AxisY.Title.Visible = True
             int_diagram.AxisX.Label.Angle = 20
 
@@ -664,9 +664,9 @@ Public Class graphique
         For i = 0 To axis.CurrentWidth - 1
 
             If i > 0 Then
-                result = result + Me.divider + CType(axis.Dims(i), CubeField).DisplayLabel
+                result = result + Me.divider + axis.Dims(i).DisplayLabel
             Else
-                result += CType(axis.Dims(i), CubeField).DisplayLabel
+                result += axis.Dims(i).DisplayLabel
 
             End If
         Next
@@ -693,7 +693,7 @@ Public Class graphique
 
             Dimension = axis.Dims(i)
             dim_1 = Dimension.SliceDim.CubeDim
-            sub_dim = CType(Dimension, CubeField).DisplayLabel
+            sub_dim = Dimension.DisplayLabel
 
             If dim_1.Modifier = DimModifier.Year Then
                 year1 = sub_dim
@@ -730,7 +730,7 @@ Public Class graphique
 
         For i = 0 To section.CurrentWidth - 1
 
-            Mon_Strg = section.Datapoint.GetDimValue(CType(section.Axis.Dims(i), ContourField).Name).ToString
+            Mon_Strg = section.Datapoint.GetDimValue(section.Axis.Dims(i).Name).ToString
 
             If section.CurrentWidth > 1 Then
 
@@ -767,9 +767,9 @@ Public Class graphique
             ViewDimens = Dimension.SliceDim.CubeDim
 
             If Dimension.CubeDim.FieldType = CubeFieldType.Date Or Dimension.CubeDim.FieldType = CubeFieldType.DateAndTime Then
-                sub_value = section.Datapoint.GetDimValue(CType(Dimension, ContourField).Name).ToShortDateString
+                sub_value = section.Datapoint.GetDimValue(Dimension.Name).ToShortDateString
             Else
-                sub_value = section.Datapoint.GetDimValue(CType(Dimension, ContourField).Name).ToString
+                sub_value = section.Datapoint.GetDimValue(Dimension.Name).ToString
             End If
 
             If ViewDimens.Modifier = DimModifier.Year Then

@@ -358,12 +358,12 @@ Partial Class sg_cube
 
         Dim i As Short
         Dim nomdim As String = ""
-        nomdim = CType(e.Dim, ContourComponents.OLAP.ContourField).Name
+        nomdim = e.Dim.Name
         For i = 1 To mes_fonctions.num_entries(p_dim_filtre, ",")
 
             If UCase(nomdim) = UCase(mes_fonctions.entry(p_dim_filtre, i, ",")) Then
 
-                CType(e, ContourComponents.OLAP.RequestEventArgs).AllowDefaultHandling = False
+                e.AllowDefaultHandling = False
             End If
         Next i
 
@@ -382,7 +382,7 @@ Partial Class sg_cube
         ' A negative level carries no dimension value, so there is nothing to filter on.
         If e.Level < 0 Then Return
 
-        Dim mydim As String = CType(e.Section.Datapoint.GetDim(e.Level), ContourComponents.OLAP.ContourField).Name
+        Dim mydim As String = e.Section.Datapoint.GetDim(e.Level).Name
         Dim myvalue As String = e.Section.GetValue(e.Level).ToString
         sg_pivot.View.Slice.DimensionsFilter.FilterValue(sg_pivot.View.Cube.Dims(mydim), myvalue, True)
         ' The double-clicked value becomes the filter of its dimension, replacing the earlier one,
@@ -454,17 +454,17 @@ Partial Class sg_cube
         ' Removes the derived facts named after the current cell's fact plus "pourc_0", "pourc_1"
         ' and "pourc_2" from both the view and the cube. A name that Find does not return is
         ' skipped, so running this twice does no harm.
-        Dim myFactName As String = CType(sg_pivot.CurrentCell.Fact, ContourField).Name + "pourc_0"
+        Dim myFactName As String = sg_pivot.CurrentCell.Fact.Name + "pourc_0"
         Dim myFact As ContourComponents.OLAP.ViewFact = sg_pivot.View.Facts.Find(myFactName)
         Dim myfact1 As CubeFact = sg_pivot.View.Cube.Facts.Find(myFactName)
         If myfact1 IsNot Nothing Then sg_pivot.View.Cube.Facts.Remove(myfact1)
         If myFact IsNot Nothing Then sg_pivot.View.Facts.Remove(myFact)
-        myFactName = CType(sg_pivot.CurrentCell.Fact, ContourField).Name + "pourc_1"
+        myFactName = sg_pivot.CurrentCell.Fact.Name + "pourc_1"
         myFact = sg_pivot.View.Facts.Find(myFactName)
         myfact1 = sg_pivot.View.Cube.Facts.Find(myFactName)
         If myfact1 IsNot Nothing Then sg_pivot.View.Cube.Facts.Remove(myfact1)
         If myFact IsNot Nothing Then sg_pivot.View.Facts.Remove(myFact)
-        myFactName = CType(sg_pivot.CurrentCell.Fact, ContourField).Name + "pourc_2"
+        myFactName = sg_pivot.CurrentCell.Fact.Name + "pourc_2"
         myFact = sg_pivot.View.Facts.Find(myFactName)
         myfact1 = sg_pivot.View.Cube.Facts.Find(myFactName)
         If myfact1 IsNot Nothing Then sg_pivot.View.Cube.Facts.Remove(myfact1)

@@ -561,11 +561,11 @@ Partial Public Class sg_cube
             ' nothing.
             If ouvert_v <> 0 Then
                 For Each mon_champ_view_dim In sg_pivot.View.Dims
-                    a += CType(1, Short)
-                    If DirectCast(sg_pivot.View.Dims.Item(a - 1), ContourComponents.OLAP.ViewDim).Axis = ContourComponents.OLAP.DimAxis.Outside Then
-                        b += CType(1, Short)
+                    a += 1
+                    If sg_pivot.View.Dims.Item(a - 1).Axis = ContourComponents.OLAP.DimAxis.Outside Then
+                        b += 1
                         If b = ouvert_v Then
-                            DirectCast(sg_pivot.View.Dims.Item(a - 1), ContourComponents.OLAP.ViewDim).Collapse(True, True)
+                            sg_pivot.View.Dims.Item(a - 1).Collapse(True, True)
                             Exit For
                         End If
                     End If
@@ -576,12 +576,12 @@ Partial Public Class sg_cube
             ' Same walk for ouvert_h, counting Horizontal dims only; zero collapses nothing.
             If ouvert_h <> 0 Then
                 For Each mon_champ_view_dim In sg_pivot.View.Dims
-                    a += CType(1, Short)
-                    If DirectCast(sg_pivot.View.Dims.Item(a - 1), ContourComponents.OLAP.ViewDim).Axis = ContourComponents.OLAP.DimAxis.Horizontal Then
-                        b += CType(1, Short)
+                    a += 1
+                    If sg_pivot.View.Dims.Item(a - 1).Axis = ContourComponents.OLAP.DimAxis.Horizontal Then
+                        b += 1
 
                         If b = ouvert_h Then
-                            DirectCast(sg_pivot.View.Dims.Item(a - 1), ContourComponents.OLAP.ViewDim).Collapse(True, True)
+                            sg_pivot.View.Dims.Item(a - 1).Collapse(True, True)
                             Exit For
                         End If
                     End If

@@ -25,11 +25,11 @@ Partial Public Class sg_cube
         Dim fact1 As ViewFact
         Dim fact_Name As String
         Dim factcb As CubeFact
-        fact_Name = CType(sg_pivot.CurrentCell.Fact, ContourField).Name & "pourc_0"
+        fact_Name = sg_pivot.CurrentCell.Fact.Name & "pourc_0"
         fact1 = sg_pivot.CurrentCell.Fact
         factcb = sg_pivot.View.Cube.Facts.Find(fact_Name)
         If factcb Is Nothing Then
-            factcb = New CubeFact(fact_Name, "PercentsToSubtotal(" & CType(fact1, CubeField).Name & ")")
+            factcb = New CubeFact(fact_Name, "PercentsToSubtotal(" & fact1.Name & ")")
             factcb.Caption = fact1.Caption & " % sous total"
             fact1 = sg_pivot.View.Facts.Find(fact_Name)
             sg_pivot.View.Cube.Facts.Add(factcb)
@@ -47,11 +47,11 @@ Partial Public Class sg_cube
             End If
         End If
         ' The current fact is read again because fact1 was overwritten by the view lookup above.
-        fact_Name = CType(sg_pivot.CurrentCell.Fact, ContourField).Name & "pourc_1"
+        fact_Name = sg_pivot.CurrentCell.Fact.Name & "pourc_1"
         fact1 = sg_pivot.CurrentCell.Fact
         factcb = sg_pivot.View.Cube.Facts.Find(fact_Name)
         If factcb Is Nothing Then
-            factcb = New CubeFact(fact_Name, "PercentsToTotal(" & CType(fact1, CubeField).Name & ")")
+            factcb = New CubeFact(fact_Name, "PercentsToTotal(" & fact1.Name & ")")
             factcb.Caption = fact1.Caption & " % total"
             sg_pivot.View.Cube.Facts.Add(factcb)
             factcb.Active = True
@@ -64,11 +64,11 @@ Partial Public Class sg_cube
             End If
         End If
 
-        fact_Name = CType(sg_pivot.CurrentCell.Fact, ContourField).Name & "pourc_2"
+        fact_Name = sg_pivot.CurrentCell.Fact.Name & "pourc_2"
         fact1 = sg_pivot.CurrentCell.Fact
         factcb = sg_pivot.View.Cube.Facts.Find(fact_Name)
         If factcb Is Nothing Then
-            factcb = New CubeFact(fact_Name, "PercentsToGrandtotal(" & CType(fact1, CubeField).Name & ")")
+            factcb = New CubeFact(fact_Name, "PercentsToGrandtotal(" & fact1.Name & ")")
             factcb.Caption = fact1.Caption & "% total Géné"
             sg_pivot.View.Cube.Facts.Add(factcb)
             factcb.Active = True

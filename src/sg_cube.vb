@@ -445,18 +445,18 @@ Partial Public Class sg_cube
             sg_pivot = Nothing
             sg_pivot = New ContourComponents.OLAP.ContourGrid
             ' When the first slice has several views the second one is used, otherwise the first.
-            ' That view must be a GridView whose client is a ContourGrid, or the casts throw.
+            ' That view must be a GridView, or the cast throws.
             If r.Cube.Slices.Item(0).Views.Count > 1 Then
-                sg_pivot = CType(CType(r.Cube.Slices.Item(0).Views.Item(1), ContourComponents.OLAP.GridView).Client, ContourComponents.OLAP.ContourGrid)
+                sg_pivot = CType(r.Cube.Slices.Item(0).Views.Item(1), ContourComponents.OLAP.GridView).Client
             Else
-                sg_pivot = CType(CType(r.Cube.Slices.Item(0).Views.Item(0), ContourComponents.OLAP.GridView).Client, ContourComponents.OLAP.ContourGrid)
+                sg_pivot = CType(r.Cube.Slices.Item(0).Views.Item(0), ContourComponents.OLAP.GridView).Client
             End If
             ContourCube1 = r.Cube
             ContourSlice1.Cube = ContourCube1
             ' From here ContourSlice1 is slice 0 of the loaded cube, and that slice drives the
             ' grid's view.
             ContourSlice1 = r.Cube.Slices.Item(0)
-            CType(sg_pivot.View, ContourComponents.OLAP.ContourView).Slice = ContourSlice1
+            sg_pivot.View.Slice = ContourSlice1
             Controls.Add(Me.sg_pivot)
             sg_pivot.TitleSettings.Visible = True
             ' The grid sits below the menu and leaves 40 pixels at the bottom and 10 at the side,
@@ -480,13 +480,13 @@ Partial Public Class sg_cube
                 sg_pivot = New ContourComponents.OLAP.ContourGrid
                 r = ContourComponents.OLAP.MicroCube.LoadMetadata(p_look)
                 If r.Cube.Slices.Item(0).Views.Count > 1 Then
-                    sg_pivot = CType(CType(r.Cube.Slices.Item(0).Views.Item(1), ContourComponents.OLAP.GridView).Client, ContourComponents.OLAP.ContourGrid)
+                    sg_pivot = CType(r.Cube.Slices.Item(0).Views.Item(1), ContourComponents.OLAP.GridView).Client
                 Else
-                    sg_pivot = CType(CType(r.Cube.Slices.Item(0).Views.Item(0), ContourComponents.OLAP.GridView).Client, ContourComponents.OLAP.ContourGrid)
+                    sg_pivot = CType(r.Cube.Slices.Item(0).Views.Item(0), ContourComponents.OLAP.GridView).Client
                 End If
-                CType(sg_pivot.View, ContourComponents.OLAP.ContourView).Cube.SetDataBinding(Nothing, p_nom_fichier)
+                sg_pivot.View.Cube.SetDataBinding(Nothing, p_nom_fichier)
                 sg_pivot.TitleSettings.Visible = True
-                t = mes_fonctions.entry(p_look, CStr(mes_fonctions.num_entries(p_look, "\")), "\")
+                t = mes_fonctions.entry(p_look, mes_fonctions.num_entries(p_look, "\"), "\")
                 sg_pivot.TitleSettings.Text = t
                 sg_pivot.Top = MenuStrip1.Height
                 sg_pivot.Height = Me.Height - MenuStrip1.Height - 40
