@@ -56,12 +56,10 @@ Public Class graphique
     ''' first dimension on each axis gives labels, and only the first visible fact is plotted.
     ''' </summary>
     Public Sub multiplydimensionschart_cell(ByVal le_grid As Object)
-        Dim Dimension1, Dimension2 As ViewDim
+        Dim Dimension1 As ViewDim
         Dim Element1 As Double()
         Dim mavue As Object
-        Dim lesrows_cell As Long
         Dim mesFacts As ViewFact
-        Dim Serie3Vis As LineSeriesView
         Dim serie1Vis As DevExpress.XtraCharts.Series
         Dim ma_point_op As PiePointOptions
         Dim point3 As SeriesPoint
@@ -80,16 +78,12 @@ Public Class graphique
             ' Only the first visible fact is charted; any others are ignored.
             mesFacts = .VisibleFacts(0)
             Dimension1 = axe_lignes.Dims(0)
-            Dimension2 = axe_colonnes.Dims(0)
 
             ReDim Element1(1)
-            Serie3Vis = New LineSeriesView
 
             ' Clearing first means a reload after a type change replaces the series instead of
             ' adding to them. Titles are not cleared here.
             Chartcontrol1.Series.Clear()
-            lesrows_cell = 10
-            lerow = 0
 
             For lerow = 0 To axe_lignes.Length - 1
                 With mavue
@@ -132,7 +126,6 @@ Public Class graphique
                         End If
 
                         Dim lescol As Long
-                        lescol = 0
 
                         For lescol = 0 To axe_colonnes.Length - 1
                             If Not cell_index.CellType = ContourComponents.OLAP.CellType.RowTotal And Not cell_index.CellType = ContourComponents.OLAP.CellType.GrandTotal Then
@@ -140,8 +133,7 @@ Public Class graphique
                                 ' The point argument is this column's value for the first
                                 ' horizontal dimension.
                                 cell_index = mavue.Cell(lescol, lerow)
-                                Dim mon_txt3 As String = ""
-                                mon_txt3 = cell_index.Datapoint.GetDimValue(axe_colonnes.Dims(0).Name).ToString
+                                Dim mon_txt3 As String = cell_index.Datapoint.GetDimValue(axe_colonnes.Dims(0).Name).ToString
                                 monresult2 = cell_index.GetValue(mesFacts)
 
                                 ' Invalid results are plotted as 0, so each series still gets one
@@ -215,8 +207,6 @@ Public Class graphique
         mon_titre.Font = Me.le_cube.sg_pivot.TitleSettings.Font
 
 
-        If Chartcontrol1.Titles.Count > 0 Then
-        End If
         Chartcontrol1.Titles.Add(mon_titre)
         Call charge_graphique()
     End Sub
@@ -279,10 +269,8 @@ Public Class graphique
         Dim Axis1, Axis2 As ViewAxis
         Dim Serie1 As DevExpress.XtraCharts.Series
         Dim Serie0 As LineSeriesView
-        Dim Elements As Double()
         Dim monnum2, rows_total As Long
         Dim Facts1 As ViewFact
-        Dim marker_size As Short
         Dim pivot_view As ContourView = CType(le_grid.View, ContourView)
 
 
@@ -291,7 +279,6 @@ Public Class graphique
             Axis2 = .VerticalAxis
             Axis1 = .HorizontalAxis
 
-            ReDim Elements(1)
             Facts1 = .VisibleFacts(0)
             Chartcontrol1.Series(0).LegendText = "ma legende"
 
@@ -319,8 +306,6 @@ Public Class graphique
             End If
 
             Chartcontrol1.Series.Clear()
-            marker_size = 100
-            monnum2 = 0
 
             If Axis2.Dims.Count > 0 And Axis1.Dims.Count > 0 Then
                 For monnum2 = 0 To rows_total - 1

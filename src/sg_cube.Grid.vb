@@ -21,7 +21,6 @@ Partial Class sg_cube
         Dim listeElement As String = ""
         Dim memeelement As Boolean = False
         Dim element As String = ""
-        Dim presend As Boolean = False
         Try
 
             ' Dimensions are paired with value lists by position, so both strings must list their
@@ -116,13 +115,11 @@ Partial Class sg_cube
                         sg_pivot.Header.Height = 30
                         sg_pivot.Report(fileName, "", GridExportFormat.CSVListing)
                     Case "CUBES"
-                        Dim microcube1 As MicroCube = CType(sg_pivot.View.Cube, NodeComponent).Microcube
                         MicroCube.SaveCube(sg_pivot.View.Cube, fileName)
                         ' The saved data file is remembered so that a later layout load ("CUBELS")
                         ' can bind to it.
                         p_nom_fichier = fileName
                     Case "CUBESS"
-                        Dim microcube2 As MicroCube = CType(sg_pivot.View.Cube, NodeComponent).Microcube
                         sg_pivot.Header.Height = 30
                         MicroCube.SaveMetadata(sg_pivot.View.Cube, fileName)
                     Case "CUBEL"
@@ -419,8 +416,6 @@ Partial Class sg_cube
     End Sub
 
     Private Sub sg_pivot_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles sg_pivot.MouseDown
-        Dim Col As Long = Me.sg_pivot.CurrentCell.Col
-        Dim Row As Long = Me.sg_pivot.CurrentCell.Row
         If e.Button = Windows.Forms.MouseButtons.Right Then
             ' The context menu is placed from the form's screen position plus the click offset,
             ' lowered by 50 pixels.
@@ -432,16 +427,12 @@ Partial Class sg_cube
     End Sub
 
     Private Sub ColonnesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ColonnesToolStripMenuItem.Click
-        Dim Col As Long = Me.sg_pivot.CurrentCell.Col
-        Dim Row As Long = Me.sg_pivot.CurrentCell.Row
         ' Sorts the column axis by the fact values in the current cell's position.
-        sg_pivot.SortByFact(ContourComponents.OLAP.DimAxis.Columns, CType(Col, Integer), CType(Row, Integer))
+        sg_pivot.SortByFact(ContourComponents.OLAP.DimAxis.Columns, sg_pivot.CurrentCell.Col, sg_pivot.CurrentCell.Row)
     End Sub
 
     Private Sub LignesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LignesToolStripMenuItem.Click
-        Dim Col As Long = Me.sg_pivot.CurrentCell.Col
-        Dim Row As Long = Me.sg_pivot.CurrentCell.Row
-        sg_pivot.SortByFact(ContourComponents.OLAP.DimAxis.Rows, CType(Col, Integer), CType(Row, Integer))
+        sg_pivot.SortByFact(ContourComponents.OLAP.DimAxis.Rows, sg_pivot.CurrentCell.Col, sg_pivot.CurrentCell.Row)
 
     End Sub
 

@@ -232,7 +232,6 @@ Partial Public Class sg_cube
     ''' check. A check that throws disables Bok. A check that returns False leaves Bok as it was.
     ''' </summary>
     Private Sub btest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btest.Click
-        Dim mygoodformula As Boolean = False
         Try
             If ContourCube1.CalcContext.CheckFormula(la_formule.Text, FormulaCheckLevel.Prepare, True) Then
                 If ContourCube1.CalcContext.CheckFormula(la_formule.Text, FormulaCheckLevel.SyntaxCheck, True) Then

@@ -321,23 +321,8 @@ Namespace ContourComponents.OLAP
         End Sub
     End Class
 
-    ''' <summary>Base of the cube: the MicroCube that holds it.</summary>
-    Public Class NodeComponent
-        Inherits DesignComponent
-        Private m_micro As MicroCube
-        Public Property Microcube As MicroCube
-            Get
-                If m_micro Is Nothing Then m_micro = New MicroCube With {.Cube = CType(Me, ContourCube)}
-                Return m_micro
-            End Get
-            Set(ByVal value As MicroCube)
-                m_micro = value
-            End Set
-        End Property
-    End Class
-
     Public Class ContourCube
-        Inherits NodeComponent
+        Inherits DesignComponent
 
         Private m_source As Object
         Private m_member As String

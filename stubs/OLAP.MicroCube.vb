@@ -257,9 +257,7 @@ Namespace ContourComponents.OLAP
                 If ve IsNot Nothing Then LoadView(ve, view, g)
             Next
             OlapState.Touch()
-            Dim m As New MicroCube With {.Cube = cube}
-            cube.Microcube = m
-            Return m
+            Return New MicroCube With {.Cube = cube}
         End Function
 
         Private Shared Sub LoadView(ByVal ve As XmlElement, ByVal v As GridView, ByVal g As ContourGrid)
