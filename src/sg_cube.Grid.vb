@@ -400,7 +400,7 @@ Partial Class sg_cube
         If UCase(p_frooze) = "O" Then Return
         ' With p_superutilisateur exactly "N", the style editor opens with EnabledPages 4; any
         ' other value gives 7.
-        If UCase(p_superutilisateur = "N") Then
+        If p_superutilisateur = "N" Then
             ContourStyleEditor1.EnabledPages = 4
 
         Else

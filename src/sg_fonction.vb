@@ -45,8 +45,8 @@ Imports System.Drawing
         ' and 0 or less returns an empty string.
         For i = 1 To instance_recherchee
             Dim suivante As Integer
-            ' Compare mode 0 is binary, so a letter separator matches only in the same case.
-            suivante = InStr(pos, chaine, separateur, 0)
+            ' A binary compare, so a letter separator matches only in the same case.
+            suivante = InStr(pos, chaine, separateur, CompareMethod.Binary)
 			
 			
 			
@@ -103,7 +103,7 @@ Imports System.Drawing
         Do 
 			
             ' The count is separators plus one, so "a|b|c" gives 3 and an empty string gives 1.
-            num_separateurp1 = InStr(pos, chaine_compl, separateur, 0)
+            num_separateurp1 = InStr(pos, chaine_compl, separateur, CompareMethod.Binary)
             If num_separateurp1 <= 0 Then Exit Do
 			
             nombre = nombre + 1
@@ -130,9 +130,9 @@ Imports System.Drawing
             separateur = "|"
         End If
 
-        ' Compare mode 1 splits as text, so a letter separator matches in either case; the fields
+        ' A text compare splits, so a letter separator matches in either case; the fields
         ' are then upper-cased so the match ignores case too.
-        t_chaine = Split(chaine_compl, separateur, , 1)
+        t_chaine = Split(chaine_compl, separateur, , CompareMethod.Text)
 		
 
         For i = 0 To UBound(t_chaine)
