@@ -574,7 +574,7 @@ Public Class graphique
     ''' the position on the other axis. Invalid results are plotted as 0.
     ''' </summary>
     Public Sub ReadAxis(ByVal Axis As ViewAxis, ByVal Fact As ViewFact, ByVal Opposite As Long, ByVal la_serie1 As DevExpress.XtraCharts.Series)
-        Dim ClosedDimensions As Long
+        Dim la_colonne As Long
         Dim Dimension As ViewDim
         Dim i, la_ligne, Elements As Long
 
@@ -606,9 +606,9 @@ Public Class graphique
                 ' For the horizontal axis the cell read is Cell(i, Opposite); for the vertical
                 ' axis it is Cell(Opposite, i).
                 If Axis Is Axis.View.HorizontalAxis Then
-                    ClosedDimensions = i
+                    la_colonne = i
                 Else
-                    ClosedDimensions = Opposite
+                    la_colonne = Opposite
                 End If
                 If Axis Is Axis.View.HorizontalAxis Then
                     la_ligne = Opposite
@@ -616,9 +616,9 @@ Public Class graphique
                     la_ligne = i
                 End If
                 Dim my_result As CalcResult
-                my_result = Axis.View.Cell(CInt(ClosedDimensions), CInt(la_ligne)).Datapoint.GetFactValue(Fact)
+                my_result = Axis.View.Cell(CInt(la_colonne), CInt(la_ligne)).Datapoint.GetFactValue(Fact)
                 If my_result.IsValid = True Then
-                    Element3(0) = Axis.View.Cell(CInt(ClosedDimensions), CInt(la_ligne)).Datapoint.GetFactValue(Fact).Value
+                    Element3(0) = Axis.View.Cell(CInt(la_colonne), CInt(la_ligne)).Datapoint.GetFactValue(Fact).Value
                 Else
                     Element3(0) = 0
                 End If

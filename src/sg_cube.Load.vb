@@ -16,10 +16,10 @@ Partial Public Class sg_cube
 
         Dim h, g As Integer
         Dim c As Short
-        Dim le_nom_champ_inv As String
+        Dim le_sans_total As String
         Dim dim_temp, le_type, mes_temp, le_type_calcul, le_format As String
 
-        Dim ma_dim_temp, ma_dim_temp_inv As String
+        Dim ma_dim_temp, le_format_inv As String
 
         Dim mon_champ_dim As ContourComponents.OLAP.CubeDim
         Dim mon_champ_slice As ContourComponents.OLAP.SliceDim
@@ -168,12 +168,12 @@ Partial Public Class sg_cube
                     dim_temp = ""
                     le_type = ""
                     le_format = ""
-                    le_nom_champ_inv = ""
+                    le_sans_total = ""
 
                     mon_champ_dim = New ContourComponents.OLAP.CubeDim()
                     dim_temp = mes_fonctions.entry(les_dimensions, c, ",")
                     If mes_fonctions.num_entries(dim_temp, "!") > 1 Then
-                        le_nom_champ_inv = mes_fonctions.entry(dim_temp, 2, "!")
+                        le_sans_total = mes_fonctions.entry(dim_temp, 2, "!")
                         le_type = mes_fonctions.entry(dim_temp, 3, "!")
                         le_format = mes_fonctions.entry(dim_temp, 4, "!")
                         dim_temp = mes_fonctions.entry(dim_temp, 1, "!")
@@ -201,9 +201,9 @@ Partial Public Class sg_cube
                     If le_format <> "" Then
                         sg_pivot.View.Dims.Item(p_DataTable.Columns.Item(dim_temp).ColumnName).Format = le_format
                     End If
-                    If UCase(le_nom_champ_inv) = "O" Then
+                    If UCase(le_sans_total) = "O" Then
                         sg_pivot.View.Dims.Item(p_DataTable.Columns.Item(dim_temp).ColumnName).NoTotals = True
-                        le_nom_champ_inv = ""
+                        le_sans_total = ""
                     End If
                     sg_pivot.View.Dims.Item(p_DataTable.Columns.Item(dim_temp).ColumnName).AutoWidth = True
                     sg_pivot.DimFilter.AllowFilter = True
@@ -417,13 +417,13 @@ Partial Public Class sg_cube
                 For c = 1 To mes_fonctions.num_entries(les_dimensions_inv, ",")
                     ma_dim_temp = ""
                     le_type = ""
-                    ma_dim_temp_inv = ""
-                    le_nom_champ_inv = ""
+                    le_format_inv = ""
+                    le_sans_total = ""
                     ma_dim_temp = mes_fonctions.entry(les_dimensions_inv, c, ",")
                     If mes_fonctions.num_entries(ma_dim_temp, "!") > 1 Then
-                        le_nom_champ_inv = mes_fonctions.entry(ma_dim_temp, 2, "!")
+                        le_sans_total = mes_fonctions.entry(ma_dim_temp, 2, "!")
                         le_type = mes_fonctions.entry(ma_dim_temp, 3, "!")
-                        ma_dim_temp_inv = mes_fonctions.entry(ma_dim_temp, 4, "!")
+                        le_format_inv = mes_fonctions.entry(ma_dim_temp, 4, "!")
                         ma_dim_temp = mes_fonctions.entry(ma_dim_temp, 1, "!")
                     End If
                     mon_champ_dim = New ContourComponents.OLAP.CubeDim()
@@ -436,8 +436,8 @@ Partial Public Class sg_cube
                     If LCase(le_type) = "date" Then mon_champ_dim.FieldType = CubeFieldType.DateTime
                     If LCase(le_type) = "double" Then mon_champ_dim.FieldType = CubeFieldType.Double
 
-                    If ma_dim_temp_inv <> "" Then
-                        mon_champ_dim.Format = ma_dim_temp_inv
+                    If le_format_inv <> "" Then
+                        mon_champ_dim.Format = le_format_inv
                     End If
                     ContourCube1.Dims.Add(mon_champ_dim)
                     mon_champ_slice = New ContourComponents.OLAP.SliceDim()
@@ -445,8 +445,8 @@ Partial Public Class sg_cube
                     mon_champ_slice.Axis = DimAxis.Vertical
 
 
-                    If ma_dim_temp_inv <> "" Then
-                        sg_pivot.View.Dims.Item(p_DataTable.Columns.Item(ma_dim_temp).ColumnName).Format = ma_dim_temp_inv
+                    If le_format_inv <> "" Then
+                        sg_pivot.View.Dims.Item(p_DataTable.Columns.Item(ma_dim_temp).ColumnName).Format = le_format_inv
                     End If
 
                     ContourSlice1.Dims.Add(mon_champ_slice)

@@ -165,18 +165,10 @@ erreur:
 
         Dim ta_options() As String ' Taille de la police : "12", Mots reserves "R","G","N","I","U","B", police : "Arial Narrow"
         ta_options = Split(option_police, ",")
-        Dim g As Boolean = False
         Dim style_italique As Boolean = False
         Dim style_barre As Boolean = False
         Dim style_gras As Boolean = False
         Dim style_souligne As Boolean = False
-
-        For i = 0 To UBound(ta_options)
-            If LCase(ta_options(i)) = "regular" Then
-                g = True
-                Exit For
-            End If
-        Next i
 
         Dim vta_font_style As System.Drawing.FontStyle
 
